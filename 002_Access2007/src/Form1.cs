@@ -30,6 +30,8 @@ namespace Access2007
                 {
                     access.FileName = openFileDialog1.FileName;
                     access.Connect();
+                    Properties.Settings.Default.DbPath = access.FileName;
+                    Properties.Settings.Default.Save();
                     textBox1.AppendText("接続しました。\r\n");
                     sLabel1.Text = openFileDialog1.FileName + "に接続中。";
                     txtCommand.Enabled = true;
@@ -187,6 +189,8 @@ namespace Access2007
                     openFileDialog1.FileName = dbPath;
                     access.FileName = openFileDialog1.FileName;
                     access.Connect();
+                    Properties.Settings.Default.DbPath = access.FileName;
+                    Properties.Settings.Default.Save();
                     textBox1.AppendText("接続しました。\r\n");
                     sLabel1.Text = openFileDialog1.FileName + "に接続中。";
                     txtCommand.Enabled = true;

@@ -5,8 +5,6 @@ using System.IO;
 
 namespace Access2007
 {
-    public delegate void SetCommandDelegate(string cmd);
-
     public partial class HistoryForm : Form
     {
         public string FileName;
@@ -33,7 +31,9 @@ namespace Access2007
             FileName = Application.UserAppDataPath + @"\History.txt";
             if (File.Exists(FileName))
             {
-                textBox1.Text = File.ReadAllText(FileName, Encoding.GetEncoding("Shift_JIS"));
+                // Commands added before the first Show follow the saved ones.
+                string saved = File.ReadAllText(FileName, Encoding.GetEncoding("Shift_JIS"));
+                textBox1.Text = textBox1.Text == "" ? saved : saved + "\r\n" + textBox1.Text;
             }
         }
         public void AddNew(string cmd)
