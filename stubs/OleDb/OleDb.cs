@@ -74,7 +74,9 @@ namespace System.Data.OleDb
             string provider = (string)cs["Provider"];
             if (Array.FindIndex(Providers, p => string.Equals(p, provider, StringComparison.OrdinalIgnoreCase)) < 0)
                 throw new InvalidOperationException("The '" + provider + "' provider is not registered on the local machine.");
-            string file = (string)cs["Data Source"];
+            // SQLite takes the name literally: the Windows separators that MONO_IOMAP maps for
+            // file calls are mapped here too.
+            string file = ((string)cs["Data Source"] ?? "").Replace('\\', IO.Path.DirectorySeparatorChar);
             if (!IO.File.Exists(file))
                 throw new OleDbException("Could not find file '" + file + "'.", null);
             Close();
