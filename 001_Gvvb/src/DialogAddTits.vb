@@ -233,15 +233,14 @@ Public Class DialogAddTits
         Try
             Dim cmd As New OleDbCommand
             cmd.Connection = Me.command.Connection
-            ' pknumber holds the last number used. If it holds 41, this record gets 42 and the
-            ' table is set to 42.
+            ' pknumber holds the next number, as Tits takes it. If it holds 42, this record gets 42
+            ' and the table is set to 43.
             cmd.CommandText = "SELECT n FROM pknumber"
             reader = cmd.ExecuteReader
             If reader.Read Then
                 n = reader.GetInt32(0)
-                n = n + 1
                 ' This reuses the shared command, so its CommandText changes for any later caller.
-                Me.command.CommandText = "UPDATE pknumber SET n=" & n.ToString
+                Me.command.CommandText = "UPDATE pknumber SET n=" & (n + 1).ToString
                 Dim r As Integer = Me.command.ExecuteNonQuery
                 If r = 0 Then
                     MessageBox.Show("主キーの更新に失敗しました。", "エラー")

@@ -37,6 +37,8 @@ Public Class FileList
         If System.IO.Directory.Exists(directory) Then
 
             Dim files() As String = System.IO.Directory.GetFiles(directory)
+            ' Name order, as Windows lists a folder; other file systems list in no set order.
+            Array.Sort(files, StringComparer.OrdinalIgnoreCase)
             Dim t_path As String
             Dim tempextension As String
             For Each t_path In files
