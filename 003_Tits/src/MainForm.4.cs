@@ -7,8 +7,6 @@ namespace Tits
 	using System.Text;
 	using System.Windows.Forms;
 
-	using TitleClass;
-
 	public partial class MainForm : System.Windows.Forms.Form
 	{
 		/// <summary>

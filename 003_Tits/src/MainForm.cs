@@ -17,9 +17,7 @@ namespace Tits
 		public const string MutexName2 = "TitsHttp";
 		public Mutex mutex2;
 		private bool flagExist;
-		public bool WaitCursor { get; set; }
 		public string Gv;
-		public TitleClass.TitleRecord CurrentRecord { get; set; }
 		public List<TitleClass.TitleRecord> records;
 		FormDBInfo formDbInfo;
 		FormInfomation infoWindow;

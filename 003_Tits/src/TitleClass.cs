@@ -6,6 +6,16 @@ namespace Tits
     public partial class TitleClass
     {
         /// <summary>
+        /// オブジェクト区分（types テーブルの code）。0 はファイル
+        /// </summary>
+        public enum titleType
+        {
+            DIRECTORY = 1,
+            FLOPPY_DISK = 2,
+            URL = 3,
+        }
+
+        /// <summary>
         /// データベースのレコード
         /// </summary>
         public class TitleRecord
