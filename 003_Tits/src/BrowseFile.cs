@@ -22,6 +22,12 @@ namespace Tits
 			set { textBox1.Text = value; }
 		}
 
+		public override string Text
+		{
+			get { return FileName; }
+			set { FileName = value; }
+		}
+
 		public BrowseFile()
 		{
 			textBox1.Dock = DockStyle.Fill;

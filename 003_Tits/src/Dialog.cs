@@ -1,12 +1,17 @@
+using System;
 using System.Windows.Forms;
 
 namespace Tits
 {
 	/// <summary>
-	/// ダイアログの基本フォーム
+	/// ダイアログの基本フォーム。AddRow と AddOKCancel で「ラベル・入力欄」の行と OK/Cancel を並べられる
 	/// </summary>
 	public class Dialog : Form
 	{
+		private TableLayoutPanel table;
+		protected OKCancel okCancel;
+		protected ErrorProvider errors;
+
 		public Dialog()
 		{
 			FormBorderStyle = FormBorderStyle.FixedDialog;
@@ -14,6 +19,60 @@ namespace Tits
 			MinimizeBox = false;
 			ShowInTaskbar = false;
 			StartPosition = FormStartPosition.CenterParent;
+		}
+
+		/// <summary>
+		/// 表の末尾に label と control の行を加える
+		/// </summary>
+		protected T AddRow<T>(string label, T control) where T : Control
+		{
+			if (table == null)
+			{
+				table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, Padding = new Padding(8) };
+				table.ColumnStyles.Add(new ColumnStyle(SizeType.AutoSize));
+				table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
+				Controls.Add(table);
+				table.BringToFront();
+			}
+			control.Dock = DockStyle.Fill;
+			table.Controls.Add(new Label { Text = label, AutoSize = true, Anchor = AnchorStyles.Left }, 0, table.RowCount);
+			table.Controls.Add(control, 1, table.RowCount);
+			table.RowCount++;
+			return control;
+		}
+
+		/// <summary>
+		/// 下端に OK/Cancel を置く。OK は valid が真を返したときだけダイアログを閉じる
+		/// </summary>
+		protected void AddOKCancel(Func<bool> valid)
+		{
+			errors = new ErrorProvider { ContainerControl = this };
+			okCancel = new OKCancel { Dock = DockStyle.Right };
+			Panel panel = new Panel { Dock = DockStyle.Bottom, Height = okCancel.Height };
+			panel.Controls.Add(okCancel);
+			Controls.Add(panel);
+			okCancel.OnButtonClick += (buttons) =>
+			{
+				errors.Clear();
+				if (buttons == OKCancel.Buttons.CANCEL)
+				{
+					DialogResult = DialogResult.Cancel;
+				}
+				else if (valid())
+				{
+					DialogResult = DialogResult.OK;
+				}
+			};
+		}
+
+		/// <summary>
+		/// control の Text が空欄なら message を示して偽を返す
+		/// </summary>
+		protected bool Required(Control control, string message)
+		{
+			if (control.Text != "") return true;
+			errors.SetError(control, message);
+			return false;
 		}
 	}
 }
