@@ -13,15 +13,15 @@ namespace Tits
 		/// <summary> 更新するレコード（挿入のときは null） </summary>
 		protected TitleClass.TitleRecord record;
 		private List<int> typeCodes = new List<int>();
-		private TextBox txtN, txtTitle, txtInfo;
-		private BrowseFile filePath, fileImage;
-		private ComboBox cmbAuthor, cmbCategory, cmbType;
-		private NumericUpDown spinTag;
+		protected TextBox txtN, txtTitle, txtInfo;
+		protected BrowseFile filePath, fileImage;
+		protected ComboBox cmbAuthor, cmbCategory, cmbType;
+		protected NumericUpDown spinTag;
 
 		public DialogInsert()
 		{
 			Text = "項目の挿入";
-			ClientSize = new System.Drawing.Size(520, 330);
+			ClientSize = new System.Drawing.Size(520, 370);
 			txtN = AddRow("主キー", new TextBox { ReadOnly = true });
 			txtTitle = AddRow("タイトル", new TextBox());
 			filePath = AddRow("パス", new BrowseFile { AllowDrop = true, Title = "パス" });

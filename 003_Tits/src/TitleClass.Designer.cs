@@ -711,7 +711,7 @@ namespace Tits
             this.command1.CommandText = "SELECT n FROM pknumber";
             int n2 = (int)this.command1.ExecuteScalar();
             
-            if (n2 < n)
+            if (n2 <= n)
             {
                 n2 = n + 1;
                 this.command1.CommandText = "UPDATE pknumber SET n=" + n2;
