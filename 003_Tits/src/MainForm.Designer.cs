@@ -414,7 +414,7 @@ namespace Tits
 				mnuSyncNode = new ToolStripMenuItem("ツリーとの同期(&T)", null, mnuSyncNode_Click),
 			});
 			contextMenuStrip3.Opening += contextMenuStrip3_Opening;
-			dataGridView1 = new DataGridView { Dock = DockStyle.Fill, ReadOnly = true, AllowUserToAddRows = false, AllowUserToDeleteRows = false,
+			dataGridView1 = new DataGridView { Dock = DockStyle.Fill, ReadOnly = true, AllowUserToDeleteRows = false,
 				SelectionMode = DataGridViewSelectionMode.FullRowSelect, ContextMenuStrip = contextMenuStrip3 };
 			dataGridView1.DoubleClick += dataGridView1_DoubleClick;
 
@@ -453,7 +453,6 @@ namespace Tits
 			Controls.Add(menuStrip1);
 			Controls.Add(statusStrip1);
 			MainMenuStrip = menuStrip1;
-			helpProvider1.SetShowHelp(this, true);
 			Icon = Resources.Tits;
 			Text = "TITS";
 			Load += MainForm_Load;
