@@ -1,11 +1,10 @@
 using System;
-using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
 namespace Tits {
     /// <summary>
-    /// グループの項目のパス (またはサムネイルのパス) の先頭部分を置き換えるダイアログ
+    /// グループの項目のパス (またはサムネイルのパス) の一部を置き換えるダイアログ
     /// </summary>
     public class DialogModifyPath : Dialog {
         /// <summary>
@@ -20,41 +19,34 @@ namespace Tits {
             public bool Thumbnail;
         }
 
-        private IContainer components;
-        private TableLayoutPanel tableLayoutPanel1;
         private ComboBox cmbCategory;
         private ComboBox cmbAuthor;
         private TextBox txtOld;
         private TextBox txtNew;
         private CheckBox chkThumbnail;
-        private OKCancel okCancel1;
-        private ErrorProvider errorProvider1;
 
         public DialogModifyPath() {
-            this.InitializeComponent();
-            this.okCancel1.OnButtonClick += (buttons) => {
-                if (buttons == OKCancel.Buttons.OK) {
-                    errorProvider1.Clear();
-                    if (cmbCategory.Text == "") {
-                        errorProvider1.SetError(cmbCategory, "分類が空欄です。");
-                        return;
-                    }
-                    if (txtOld.Text == "") {
-                        errorProvider1.SetError(txtOld, "変更前のパスが空欄です。");
-                        return;
-                    }
-                    this.DialogResult = DialogResult.OK;
-                }
-                else {
-                    this.DialogResult = DialogResult.Cancel;
+            this.Text = "パス名の変更";
+            this.ClientSize = new Size(480, 190);
+            this.cmbCategory = AddRow("分類", new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList });
+            this.cmbAuthor = AddRow("グループ", new ComboBox());
+            this.txtOld = AddRow("変更前のパス", new TextBox());
+            this.txtNew = AddRow("変更後のパス", new TextBox());
+            this.chkThumbnail = AddRow("", new CheckBox { Text = "サムネイルのパスを変更する" });
+            this.cmbCategory.SelectedIndexChanged += (sender, e) => {
+                DialogDuplicate.FillAuthors(cmbCategory, cmbAuthor);
+                if (cmbAuthor.Items.Count > 0) {
+                    cmbAuthor.SelectedIndex = 0;
                 }
             };
+            this.cmbCategory.Items.AddRange(Document.titles.GetCategories());
+            AddOKCancel(() => Required(cmbCategory, "分類が空欄です。") && Required(txtOld, "変更前のパスが空欄です。"));
         }
 
-        /// <summary>変更前のディレクトリ (初期値)</summary>
+        /// <summary>変更前のディレクトリ (変更前と変更後のパスの初期値)</summary>
         public string OldDirectory {
             get { return txtOld.Text; }
-            set { txtOld.Text = value; }
+            set { txtOld.Text = value; txtNew.Text = value; }
         }
 
         public ModifyItem Data {
@@ -67,71 +59,6 @@ namespace Tits {
                 item.Thumbnail = chkThumbnail.Checked;
                 return item;
             }
-        }
-
-        private void DialogModifyPath_Load(object sender, EventArgs e) {
-            this.cmbCategory.Items.AddRange(Document.titles.GetCategories());
-            this.txtNew.Text = this.txtOld.Text;
-        }
-
-        private void cmbCategory_SelectedIndexChanged(object sender, EventArgs e) {
-            cmbAuthor.Items.Clear();
-            cmbAuthor.Items.AddRange(Document.titles.GetAuthors(cmbCategory.Text));
-            if (cmbAuthor.Items.Count > 0) {
-                cmbAuthor.SelectedIndex = 0;
-            }
-        }
-
-        protected override void Dispose(bool disposing) {
-            if (disposing && (components != null)) {
-                components.Dispose();
-            }
-            base.Dispose(disposing);
-        }
-
-        private void InitializeComponent() {
-            this.components = new Container();
-            this.tableLayoutPanel1 = new TableLayoutPanel();
-            this.cmbCategory = new ComboBox();
-            this.cmbAuthor = new ComboBox();
-            this.txtOld = new TextBox();
-            this.txtNew = new TextBox();
-            this.chkThumbnail = new CheckBox();
-            this.okCancel1 = new OKCancel();
-            this.errorProvider1 = new ErrorProvider(this.components);
-            this.tableLayoutPanel1.SuspendLayout();
-            this.SuspendLayout();
-            this.tableLayoutPanel1.ColumnCount = 2;
-            this.tableLayoutPanel1.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 110F));
-            this.tableLayoutPanel1.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
-            this.tableLayoutPanel1.Controls.Add(new Label { Text = "分類", AutoSize = true, Anchor = AnchorStyles.Left }, 0, 0);
-            this.tableLayoutPanel1.Controls.Add(this.cmbCategory, 1, 0);
-            this.tableLayoutPanel1.Controls.Add(new Label { Text = "グループ", AutoSize = true, Anchor = AnchorStyles.Left }, 0, 1);
-            this.tableLayoutPanel1.Controls.Add(this.cmbAuthor, 1, 1);
-            this.tableLayoutPanel1.Controls.Add(new Label { Text = "変更前のパス", AutoSize = true, Anchor = AnchorStyles.Left }, 0, 2);
-            this.tableLayoutPanel1.Controls.Add(this.txtOld, 1, 2);
-            this.tableLayoutPanel1.Controls.Add(new Label { Text = "変更後のパス", AutoSize = true, Anchor = AnchorStyles.Left }, 0, 3);
-            this.tableLayoutPanel1.Controls.Add(this.txtNew, 1, 3);
-            this.tableLayoutPanel1.Controls.Add(this.chkThumbnail, 1, 4);
-            this.tableLayoutPanel1.SetBounds(12, 12, 456, 145);
-            this.cmbCategory.DropDownStyle = ComboBoxStyle.DropDownList;
-            this.cmbCategory.Dock = DockStyle.Fill;
-            this.cmbCategory.SelectedIndexChanged += new EventHandler(this.cmbCategory_SelectedIndexChanged);
-            this.cmbAuthor.Dock = DockStyle.Fill;
-            this.txtOld.Dock = DockStyle.Fill;
-            this.txtNew.Dock = DockStyle.Fill;
-            this.chkThumbnail.AutoSize = true;
-            this.chkThumbnail.Text = "サムネイルのパスを変更する";
-            this.okCancel1.SetBounds(295, 165, 178, 41);
-            this.errorProvider1.ContainerControl = this;
-            this.ClientSize = new Size(480, 210);
-            this.Controls.Add(this.tableLayoutPanel1);
-            this.Controls.Add(this.okCancel1);
-            this.Text = "パス名の変更";
-            this.Load += new EventHandler(this.DialogModifyPath_Load);
-            this.tableLayoutPanel1.ResumeLayout(false);
-            this.tableLayoutPanel1.PerformLayout();
-            this.ResumeLayout(false);
         }
     }
 }

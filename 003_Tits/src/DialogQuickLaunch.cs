@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.ComponentModel;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
@@ -10,20 +9,30 @@ namespace Tits {
     /// クィック起動のプログラム (ツールバーのボタン) を追加・削除するダイアログ
     /// </summary>
     public class DialogQuickLaunch : Dialog {
-        private IContainer components;
         private ListView listView1;
         private TextBox txtName;
         private BrowseFile filePath;
-        private Button btnAdd;
-        private Button btnDelete;
-        private OKCancel okCancel1;
-        private ErrorProvider errorProvider1;
 
         public DialogQuickLaunch() {
-            this.InitializeComponent();
-            this.okCancel1.OnButtonClick += (buttons) => {
-                this.DialogResult = (buttons == OKCancel.Buttons.OK) ? DialogResult.OK : DialogResult.Cancel;
-            };
+            this.Text = "クィック起動";
+            this.ClientSize = new Size(480, 340);
+            this.listView1 = new ListView { View = View.Details, FullRowSelect = true, HideSelection = false, Dock = DockStyle.Fill };
+            this.listView1.Columns.Add("名前", 120);
+            this.listView1.Columns.Add("パス", 320);
+            this.txtName = new TextBox { Location = new Point(80, 8), Width = 200 };
+            this.filePath = new BrowseFile { Location = new Point(80, 36), Width = 300, Title = "プログラムの選択",
+                Filter = "プログラム (*.exe)|*.exe|すべてのファイル (*.*)|*.*" };
+            Button btnDelete = new Button { Text = "削除", Location = new Point(390, 4), AutoSize = true };
+            Button btnAdd = new Button { Text = "追加", Location = new Point(390, 34), AutoSize = true };
+            btnDelete.Click += new EventHandler(this.btnDelete_Click);
+            btnAdd.Click += new EventHandler(this.btnAdd_Click);
+            Panel panel = new Panel { Dock = DockStyle.Bottom, Height = 66 };
+            panel.Controls.AddRange(new Control[] { new Label { Text = "名前", AutoSize = true, Location = new Point(8, 11) }, this.txtName,
+                new Label { Text = "プログラム", AutoSize = true, Location = new Point(8, 40) }, this.filePath, btnDelete, btnAdd });
+            this.Controls.Add(panel);
+            AddOKCancel(() => true);
+            this.Controls.Add(this.listView1);
+            this.listView1.BringToFront();
         }
 
         /// <summary>一覧が変更されたとき真</summary>
@@ -54,9 +63,8 @@ namespace Tits {
 
         /// <summary>名前が空欄のときはファイル名を名前にする</summary>
         private void btnAdd_Click(object sender, EventArgs e) {
-            errorProvider1.Clear();
-            if (filePath.FileName == "") {
-                errorProvider1.SetError(filePath, "プログラムのパスが空欄です。");
+            errors.Clear();
+            if (!Required(filePath, "プログラムのパスが空欄です。")) {
                 return;
             }
             QuickLaunchItem item = new QuickLaunchItem();
@@ -73,49 +81,6 @@ namespace Tits {
                 listView1.Items.Remove(listView1.SelectedItems[0]);
                 IsDirty = true;
             }
-        }
-
-        protected override void Dispose(bool disposing) {
-            if (disposing && (components != null)) {
-                components.Dispose();
-            }
-            base.Dispose(disposing);
-        }
-
-        private void InitializeComponent() {
-            this.components = new Container();
-            this.listView1 = new ListView();
-            this.txtName = new TextBox();
-            this.filePath = new BrowseFile();
-            this.btnAdd = new Button();
-            this.btnDelete = new Button();
-            this.okCancel1 = new OKCancel();
-            this.errorProvider1 = new ErrorProvider(this.components);
-            this.SuspendLayout();
-            this.listView1.View = View.Details;
-            this.listView1.FullRowSelect = true;
-            this.listView1.HideSelection = false;
-            this.listView1.Columns.Add("名前", 120);
-            this.listView1.Columns.Add("パス", 300);
-            this.listView1.SetBounds(12, 12, 456, 180);
-            this.btnDelete.SetBounds(386, 198, 82, 28);
-            this.btnDelete.Text = "削除";
-            this.btnDelete.Click += new EventHandler(this.btnDelete_Click);
-            this.Controls.Add(new Label { Text = "名前", AutoSize = true, Location = new Point(12, 240) });
-            this.txtName.SetBounds(80, 237, 150, 19);
-            this.Controls.Add(new Label { Text = "プログラム", AutoSize = true, Location = new Point(12, 268) });
-            this.filePath.SetBounds(80, 262, 300, 25);
-            this.filePath.Filter = "プログラム (*.exe)|*.exe|すべてのファイル (*.*)|*.*";
-            this.filePath.Title = "プログラムの選択";
-            this.btnAdd.SetBounds(386, 260, 82, 28);
-            this.btnAdd.Text = "追加";
-            this.btnAdd.Click += new EventHandler(this.btnAdd_Click);
-            this.okCancel1.SetBounds(295, 300, 178, 41);
-            this.errorProvider1.ContainerControl = this;
-            this.ClientSize = new Size(480, 345);
-            this.Controls.AddRange(new Control[] { this.listView1, this.btnDelete, this.txtName, this.filePath, this.btnAdd, this.okCancel1 });
-            this.Text = "クィック起動";
-            this.ResumeLayout(false);
         }
     }
 }
