@@ -13,7 +13,7 @@ namespace Tits {
         public DialogRegister() {
             this.Text = "CSV の登録";
             this.ClientSize = new Size(620, 330);
-            this.Controls.Add(new Label { Dock = DockStyle.Top, Height = 34, Padding = new Padding(4),
+            this.Controls.Add(new Label { Dock = DockStyle.Top, Height = 44, Padding = new Padding(4),
                 Text = "1 行に 1 項目を、コンマまたはタブで区切って入力します。\r\n"
                     + "主キー,タイトル,パス,サムネイル,グループ,分類,備考,オブジェクト区分,タグ,タイムスタンプ" });
             this.txtCSV = new TextBox { Multiline = true, WordWrap = false, ScrollBars = ScrollBars.Both, AcceptsReturn = true, Dock = DockStyle.Fill };
