@@ -1,20 +1,14 @@
 using System.Drawing;
-using System.Windows.Forms;
 
 namespace Tits {
     /// <summary>
-    /// types テーブル (オブジェクト区分の番号と名前) を編集するダイアログ。OK で書き戻す
+    /// types テーブル (オブジェクト区分の番号と名前) を編集するダイアログ。追加と削除はすぐにテーブルに書く
     /// </summary>
     public class DialogType : Dialog {
-        private TypesClass types;
-
         public DialogType() {
             this.Text = "オブジェクト区分の編集";
             this.ClientSize = new Size(340, 300);
-            this.types = new TypesClass();
-            Button btnDelete = DialogCategory.EditTable(this, types, "番号", "名前");
-            AddOKCancel(() => DialogCategory.SaveTable(types));
-            this.okCancel.Parent.Controls.Add(btnDelete);
+            DialogCategory.EditTable(this, () => new TypesClass(), "types", "code", true, "番号", "名前");
         }
     }
 }
