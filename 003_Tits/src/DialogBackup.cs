@@ -80,9 +80,10 @@ namespace Tits {
             this.fileDB.Filter = "データベース (*.mdb)|*.mdb|すべてのファイル (*.*)|*.*";
             this.fileDB.InitalDirectory = "";
             this.fileDB.Title = "データベースファイルの選択";
-            this.okCancel1.SetBounds(310, 76, 178, 41);
+            this.okCancel1.SetBounds(278, 76, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(510, 122);
             this.Controls.AddRange(new Control[] { this.rbBackup, this.rbRestore, this.label1, this.fileDB, this.okCancel1 });
             this.Text = "バックアップ・リストア";

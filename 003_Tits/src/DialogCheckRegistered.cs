@@ -90,6 +90,7 @@ namespace Tits {
             this.btnClose.Text = "閉じる";
             this.btnClose.DialogResult = DialogResult.OK;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(578, 372);
             this.Controls.AddRange(new Control[] { this.label1, this.txtFolder, this.btnBrowse, this.chkSubDirectory, this.btnCheck,
                 this.label2, this.listBox1, this.btnClose });

@@ -62,6 +62,7 @@ namespace Tits {
             this.btnClose.Text = "閉じる";
             this.btnClose.DialogResult = DialogResult.OK;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(684, 376);
             this.Controls.AddRange(new Control[] { this.label1, this.listView1, this.btnClose });
             this.AcceptButton = this.btnClose;

@@ -117,9 +117,10 @@ namespace Tits {
             this.txtCriteria.SetBounds(110, 104, 370, 19);
             this.chkOverwrite.SetBounds(110, 132, 370, 20);
             this.chkOverwrite.Text = "既存のタイトルを削除してから読み込む (上書き)";
-            this.okCancel1.SetBounds(310, 162, 178, 41);
+            this.okCancel1.SetBounds(278, 162, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(510, 208);
             this.Controls.AddRange(new Control[] { this.rbExport, this.rbImport, this.label1, this.cmbTable, this.label2,
                 this.fileName, this.label3, this.txtCriteria, this.chkOverwrite, this.okCancel1 });

@@ -42,8 +42,9 @@ namespace Tits {
             this.txtDirectory.ReadOnly = true;
             this.chkSubDirectory.SetBounds(12, 60, 300, 20);
             this.chkSubDirectory.Text = "サブディレクトリも含める";
-            this.okCancel1.SetBounds(256, 90, 178, 41);
+            this.okCancel1.SetBounds(224, 90, 210, 41);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(446, 134);
             this.Controls.AddRange(new Control[] { this.label1, this.txtDirectory, this.chkSubDirectory, this.okCancel1 });
             this.Text = "(サブ)ディレクトリ一覧の取得";

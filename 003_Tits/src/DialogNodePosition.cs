@@ -70,9 +70,10 @@ namespace Tits {
             this.listBox1.SetBounds(12, 12, 260, 220);
             this.listBox1.Sorted = true;
             this.listBox1.DoubleClick += new EventHandler(this.listBox1_DoubleClick);
-            this.okCancel1.SetBounds(100, 238, 178, 41);
+            this.okCancel1.SetBounds(68, 238, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(296, 284);
             this.Controls.AddRange(new Control[] { this.listBox1, this.okCancel1 });
             this.ResumeLayout(false);

@@ -49,8 +49,9 @@ namespace Tits {
             this.label1.Text = "アイコンのサイズ (ピクセル)";
             this.cmbIconSize.SetBounds(170, 16, 80, 20);
             this.cmbIconSize.DropDownStyle = ComboBoxStyle.DropDownList;
-            this.okCancel1.SetBounds(96, 50, 178, 41);
+            this.okCancel1.SetBounds(64, 50, 210, 41);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(286, 96);
             this.Controls.AddRange(new Control[] { this.label1, this.cmbIconSize, this.okCancel1 });
             this.Text = "オプション";

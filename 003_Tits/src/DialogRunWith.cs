@@ -95,9 +95,10 @@ namespace Tits {
             this.btnBrowse.Click += new EventHandler(this.btnBrowse_Click);
             this.openFileDialog1.Filter = "プログラム (*.exe)|*.exe|すべてのファイル (*.*)|*.*";
             this.openFileDialog1.Title = "プログラムの選択";
-            this.okCancel1.SetBounds(306, 64, 178, 41);
+            this.okCancel1.SetBounds(274, 64, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(500, 110);
             this.Controls.AddRange(new Control[] { this.label1, this.cmbPath, this.btnBrowse, this.okCancel1 });
             this.Text = "プログラムを指定して実行";

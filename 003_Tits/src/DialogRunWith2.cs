@@ -80,8 +80,9 @@ namespace Tits {
             this.txtWorkingDirectory.SetBounds(150, 96, 330, 19);
             this.openFileDialog1.Filter = "プログラム (*.exe)|*.exe|すべてのファイル (*.*)|*.*";
             this.openFileDialog1.Title = "コマンドの選択";
-            this.okCancel1.SetBounds(306, 126, 178, 41);
+            this.okCancel1.SetBounds(274, 126, 210, 41);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(500, 172);
             this.Controls.AddRange(new Control[] { this.label1, this.txtCommand, this.btnBrowse, this.label2, this.txtParameter1,
                 this.label3, this.txtParameter2, this.label4, this.txtWorkingDirectory, this.okCancel1 });

@@ -62,9 +62,10 @@ namespace Tits {
             this.listView1.MultiSelect = false;
             this.listView1.HideSelection = false;
             this.listView1.DoubleClick += new EventHandler(this.listView1_DoubleClick);
-            this.okCancel1.SetBounds(140, 200, 178, 41);
+            this.okCancel1.SetBounds(108, 200, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(336, 246);
             this.Controls.AddRange(new Control[] { this.listView1, this.okCancel1 });
             this.Text = "アイコンの選択";

@@ -65,9 +65,10 @@ namespace Tits {
             this.label1.SetBounds(12, 19, 90, 14);
             this.label1.Text = "移動先の分類";
             this.cmbCategory.SetBounds(108, 16, 200, 20);
-            this.okCancel1.SetBounds(148, 50, 178, 41);
+            this.okCancel1.SetBounds(116, 50, 210, 41);
             this.errorProvider1.ContainerControl = this;
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(340, 96);
             this.Controls.AddRange(new Control[] { this.label1, this.cmbCategory, this.okCancel1 });
             this.Text = "ノードの移動";

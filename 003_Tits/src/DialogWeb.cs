@@ -37,8 +37,9 @@ namespace Tits {
             this.chkAutoStart.Text = "TITS の起動時にリスナを開始する";
             this.chkMinimized.SetBounds(20, 44, 300, 20);
             this.chkMinimized.Text = "リスナを最小化して起動する";
-            this.okCancel1.SetBounds(150, 76, 178, 41);
+            this.okCancel1.SetBounds(118, 76, 210, 41);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(340, 120);
             this.Controls.AddRange(new Control[] { this.chkAutoStart, this.chkMinimized, this.okCancel1 });
             this.Text = "リスナ設定";

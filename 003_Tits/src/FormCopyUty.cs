@@ -153,6 +153,7 @@ namespace Tits {
             this.DragOver += new DragEventHandler(this.Target_DragOver);
             this.DragDrop += new DragEventHandler(this.Target_DragDrop);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(482, 256);
             this.Controls.AddRange(new Control[] { this.label1, this.cmbTarget, this.btnBrowse, this.chkOverwrite, this.label2, this.listBox1 });
             this.ShowInTaskbar = false;

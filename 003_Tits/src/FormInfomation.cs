@@ -68,6 +68,7 @@ namespace Tits {
             this.btnClose.Text = "閉じる";
             this.btnClose.Click += new EventHandler(this.btnClose_Click);
             this.AutoScaleDimensions = new SizeF(6F, 12F);
+            this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(520, 360);
             this.Controls.Add(this.txtContent);
             this.Controls.Add(this.panel1);
