@@ -54,6 +54,7 @@ namespace Tits
 			okCancel.OnButtonClick += (buttons) =>
 			{
 				errors.Clear();
+				if (table != null) TakeTypedNumbers(table);
 				if (buttons == OKCancel.Buttons.CANCEL)
 				{
 					DialogResult = DialogResult.Cancel;
@@ -63,6 +64,19 @@ namespace Tits
 					DialogResult = DialogResult.OK;
 				}
 			};
+		}
+
+		/// <summary>
+		/// Mono's NumericUpDown leaves the first typed edit out of Value: the typed numbers count.
+		/// </summary>
+		protected static void TakeTypedNumbers(Control parent)
+		{
+			foreach (Control c in parent.Controls)
+			{
+				NumericUpDown spin = c as NumericUpDown;
+				decimal v;
+				if (spin != null && decimal.TryParse(spin.Text, out v)) spin.Value = Math.Max(spin.Minimum, Math.Min(spin.Maximum, v));
+			}
 		}
 
 		/// <summary>

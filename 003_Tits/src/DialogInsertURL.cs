@@ -66,6 +66,7 @@ namespace Tits {
                 new OKCancel.OKCancelDelegate((buttons) => {
                     if (buttons == OKCancel.Buttons.OK) {
                         errorProvider1.Clear();
+                        TakeTypedNumbers(tableLayoutPanel1);
                         if (txtTitle.Text == "") {
                             errorProvider1.SetError(txtTitle, "タイトルが空欄です。");
                             return;
