@@ -24,7 +24,7 @@ namespace TitsHttp
     public int Port {
         get {
             int port = 8088;
-            int.TryParse(txtPort.Text, out port);
+            if (!int.TryParse(txtPort.Text, out port)) port = 8088;
             return port;
         }
         set { txtPort.Text = value.ToString();
@@ -72,6 +72,7 @@ namespace TitsHttp
             {
                 return;
             }
+            port = 8088;
         }
 
         if (HttpClass.IsPortOccupied(port) == true && port != portBefore)

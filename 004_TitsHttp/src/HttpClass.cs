@@ -12,10 +12,6 @@ namespace TitsHttp
 {
     //http://codezine.jp/a/article.aspx?aid=297
 
-    //通知用のデリゲート
-    public delegate void NotifyStatus(string msg);
-    public delegate bool NotifyUnknownFile(string path);
-
     //HTTPサーバークラス 
     public class HttpClass
     {
@@ -129,20 +125,20 @@ namespace TitsHttp
         {
             if (result != null)
             {
-                //待機解除 
-                result.AsyncWaitHandle.Close();
-                result = null;
-
                 //スレッド処理停止フラグ
                 stopFlag = true;
+
+                //待機解除 
+                listener.Close();
+                result = null;
 
                 //リスナ停止を通知 
                 showStatus(this.getNow() + ": 停止しました。");
 
+                Opened = false;
+
                 //スレッドを終了
                 thread.Abort();
-
-                Opened = false;
 
                 titsDb.Close();
             }
@@ -230,7 +226,7 @@ namespace TitsHttp
                 case InputClass.RequestType.Html:
                     if (HomeDirectory == "")
                     {
-                        if (input.ReqString == "" || input.ReqString == "\\index.html")
+                        if (input.ReqString == "" || input.ReqString == "index.html" || input.ReqString == "\\index.html")
                         {
                             output.OutputText(Properties.Resources.HomePage);
                         }
@@ -541,7 +537,14 @@ namespace TitsHttp
 
                 case "object":
                     //グループ表示をクリック
-                    outputStr = this.DoOpenPath(input);
+                    try
+                    {
+                        outputStr = this.DoOpenPath(input);
+                    }
+                    catch (UnauthorizedAccessException)
+                    {
+                        //タイトルのフォルダ以外の画像は拒否する(エラーページ)
+                    }
                     SendText(response, outputStr);
                     break;
 

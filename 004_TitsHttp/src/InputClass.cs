@@ -27,7 +27,7 @@ namespace TitsHttp
             string addr = Request.UserHostAddress;
 
             //同一マシーン以外からのデータ要求は受け付けない
-            if (addr != MyAddress) return;
+            if (addr != MyAddress && !IPAddress.IsLoopback(Request.RemoteEndPoint.Address)) return;
 
             if (Request.RawUrl == @"/")
             {
@@ -104,7 +104,7 @@ namespace TitsHttp
                 {
                     //.cgiまたは.exeを含む文字列はCGIのコマンドとして処理
                     ReqType = RequestType.CGI;
-                    ReqString = HomeDirectory + Request.RawUrl.Replace('/', '\\');
+                    ReqString = HomeDirectory + Request.RawUrl.Replace('/', Path.DirectorySeparatorChar);
                 }
                 else
                 {

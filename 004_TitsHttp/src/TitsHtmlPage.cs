@@ -69,9 +69,9 @@ namespace TitsHttp
 					result[0] = new HRef("open.cmd?" + row[0].ToString(), row[0].ToString(), false).ToString();
                     result[1] = row[1].ToString();
                     result[2] = row[2].ToString();
-                    result[3] = row[3].ToString();
+                    result[3] = row[5].ToString();
                     result[4] = row[4].ToString();
-                    result[5] = row[5].ToString();
+                    result[5] = row[6].ToString();
 
                     ht.addRow( result );
                 }
@@ -793,7 +793,7 @@ namespace TitsHttp
             base.Begin();
             base.Header(title, "UTF-8");
 
-			add2 ("<meta http-equiv=\"refresh\" content=\"URL=0" + ";" + path + "\" />");
+			add2 ("<meta http-equiv=\"refresh\" content=\"0;URL=" + path + "\" />");
 			
             CSS ss = new CSS();
             ss.Begin();
