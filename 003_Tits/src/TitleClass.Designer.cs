@@ -707,7 +707,8 @@ namespace Tits
         public int CheckNumber()
         {
             this.command1.CommandText = "SELECT max(n) FROM titles";
-            int n = (int)this.command1.ExecuteScalar();
+            object max = this.command1.ExecuteScalar();   // NULL while titles is empty
+            int n = max is int ? (int)max : 0;
             this.command1.CommandText = "SELECT n FROM pknumber";
             int n2 = (int)this.command1.ExecuteScalar();
             

@@ -41,6 +41,7 @@ public class TitsTests : TitsFixture
         Assert.True(Document.settings.AutoConnect);
         Document.titles = null;
         Start();
+        Assert.Contains("コンテンツが登録されていません", Assert.Single(Messages));
         Assert.Equal(Db, Document.titles.DbPath);
         Assert.Equal(Db + "に接続しました。", Status);
     }
