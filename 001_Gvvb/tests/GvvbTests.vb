@@ -13,6 +13,9 @@ Public Class GvvbTests
     Private ReadOnly a, b, c, db As String
     Private ReadOnly favorites As String
     Private form As MainForm
+    Private ReadOnly ini As String = Path.Combine(Application.StartupPath, "Tits.ini")
+    Private iniBefore As String = Nothing
+    Private iniWritten As Boolean = False
 
     Private Shared ReadOnly Property Settings() As Global.Gvvb.My.MySettings
         Get
@@ -41,6 +44,9 @@ Public Class GvvbTests
         Directory.Delete(dir, True)
         File.Delete(favorites)
         Settings.Reset()
+        If iniWritten Then
+            If iniBefore Is Nothing Then File.Delete(ini) Else File.WriteAllText(ini, iniBefore)
+        End If
     End Sub
 
     Private Function Jpeg(ByVal name As String) As String
@@ -168,8 +174,10 @@ Public Class GvvbTests
 
     <Fact>
     Public Sub RegistersAnImageAndItsFolderIntoATitsDatabase()
-        ' Without a Tits.ini beside the test host, the dialog opens the database in My.Settings.
-        Assert.False(File.Exists(Path.Combine(Application.StartupPath, "Tits.ini")))
+        ' Tits writes Tits.ini beside the programs (here the test host); the dialog opens the database it names.
+        If File.Exists(ini) Then iniBefore = File.ReadAllText(ini)
+        File.WriteAllText(ini, "DBPath=" & db)
+        iniWritten = True
         Settings.NotShowUseTits = True
         Settings("Access2007") = True
         Rows("INSERT INTO categories VALUES ('写真')")
