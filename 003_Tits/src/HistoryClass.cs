@@ -20,9 +20,6 @@ namespace Tits
 			public string info;
 		}
 
-		/// <summary> 残す項目の数 </summary>
-		public const int MaxItems = 100;
-
 		public List<HistoryItem> Items = new List<HistoryItem>();
 
 		private static string FilePath
@@ -31,16 +28,11 @@ namespace Tits
 		}
 
 		/// <summary>
-		/// 先頭に追加する。同じパスの古い項目は除く
+		/// 先頭に追加する
 		/// </summary>
 		public void Add(string caption, string author, string category, string path, string info)
 		{
-			Items.RemoveAll(x => x.path == path);
 			Items.Insert(0, new HistoryItem { caption = caption, author = author, category = category, path = path, info = info });
-			if (Items.Count > MaxItems)
-			{
-				Items.RemoveRange(MaxItems, Items.Count - MaxItems);
-			}
 		}
 
 		public void Load()

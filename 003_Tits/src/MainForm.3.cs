@@ -316,7 +316,7 @@ namespace Tits
 						process1.StartInfo.FileName = Gv;
 						process1.StartInfo.Arguments = path;
 					}
-					else if( CurrentRecord.type == 2 )
+					else if( CurrentRecord != null && CurrentRecord.type == 2 )
 					{  // ボリューム
 						if( MessageBox.Show("ボリュームを開こうとしました。パス名が有効なパスで実際にメディアが適切なドライブに挿入されている"
 							+ "必要があります。\r\nこのボリュームを開きますか?", "確認", 
