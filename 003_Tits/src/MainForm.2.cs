@@ -1125,9 +1125,8 @@ namespace Tits
                 try
                 {
                     TitleClass.TitleRecord rec = new TitleClass.TitleRecord();
-                    // This replaces the new record with the current one. If TitleRecord is a
-                    // class, the edits below also change the cached record.
-                    rec = CurrentRecord;
+                    // A copy of the current record, so that the edits below leave the cached record as it is.
+                    rec = new TitleClass.TitleRecord { caption = CurrentRecord.caption, path = CurrentRecord.path, image = CurrentRecord.image, info = CurrentRecord.info, type = CurrentRecord.type, tag = CurrentRecord.tag };
                     rec.category = dlg.Category;
                     rec.author = dlg.Author;
                     if (dlg.Author == "")

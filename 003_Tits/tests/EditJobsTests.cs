@@ -151,6 +151,7 @@ public class EditJobsTests : TitsFixture
         });
         Assert.Contains("グループ名が空欄です", Messages[0]);
         Assert.Equal(2, Count("1=1"));
+        Assert.Equal("C2/G2", form.CurrentRecord.category + "/" + form.CurrentRecord.author);   // what update and copy use
     }
 
     [Fact]
