@@ -113,9 +113,9 @@ public class Server : Catalogue
     public readonly string Url;
     private readonly Process process;
 
-    public Server() : this(false, null) { }
+    public Server() : this(false) { }
 
-    protected Server(bool withHome, string display)
+    protected Server(bool withHome)
     {
         string home = withHome ? P("home") : "";
         int port = FreePort();
@@ -136,7 +136,6 @@ public class Server : Catalogue
         ProcessStartInfo psi = new ProcessStartInfo("mono", "TitsHttp.exe") { WorkingDirectory = P("app"), UseShellExecute = false };
         psi.EnvironmentVariables["XDG_DATA_HOME"] = P("share");
         psi.EnvironmentVariables["MONO_IOMAP"] = "all";
-        if (display != null) psi.EnvironmentVariables["DISPLAY"] = display;
         process = Process.Start(psi);
         for (int i = 0; i < 200 && !Answers(Url + "config.cmd"); i++) Thread.Sleep(100);
     }
@@ -164,44 +163,5 @@ public class Server : Catalogue
 // The same, with a home directory that serves its own files and CGI scripts.
 public class HomeServer : Server
 {
-    public HomeServer() : base(true, null) { }
-}
-
-// The same, on an X display of its own, where xdotool clicks its window.
-public class WindowServer : Server
-{
-    private readonly Process xvfb;
-
-    private WindowServer(Process xvfb, string display) : base(false, display)
-    {
-        this.xvfb = xvfb;
-        Display = display;
-    }
-
-    public readonly string Display;
-
-    public static WindowServer Start()
-    {
-        Process x = Process.Start(new ProcessStartInfo("Xvfb", "-displayfd 1 -nolisten tcp -screen 0 640x480x24") { UseShellExecute = false, RedirectStandardOutput = true });
-        return new WindowServer(x, ":" + x.StandardOutput.ReadLine());
-    }
-
-    public string Xdotool(string args)
-    {
-        ProcessStartInfo psi = new ProcessStartInfo("xdotool", args) { UseShellExecute = false, RedirectStandardOutput = true };
-        psi.EnvironmentVariables["DISPLAY"] = Display;
-        using (Process p = Process.Start(psi))
-        {
-            string output = p.StandardOutput.ReadToEnd();
-            p.WaitForExit();
-            return output.Trim();
-        }
-    }
-
-    public override void Dispose()
-    {
-        base.Dispose();
-        xvfb.Kill();
-        xvfb.WaitForExit();
-    }
+    public HomeServer() : base(true) { }
 }

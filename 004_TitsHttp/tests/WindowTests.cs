@@ -8,8 +8,7 @@ using TitsHttp.Properties;
 using Xunit;
 using static UiDriver;
 
-// The main window: its buttons clicked in the running TitsHttp.exe, and the preference dialog
-// through its handlers in this process.
+// The main window and its preference dialog, through their handlers in this process.
 public class WindowTests : IDisposable
 {
     private MainForm form;
@@ -40,28 +39,49 @@ public class WindowTests : IDisposable
         };
     }
 
-    // Clicks a button of the window (again, if the window took no click yet) until the service
-    // answers or not.
-    private static bool Press(WindowServer w, string window, string xy, bool answers)
+    // Whether the service answers on url; a stopped one refuses the connection.
+    private static bool Answers(string url)
     {
-        return Catalogue.Until(() =>
+        try
         {
-            w.Xdotool("mousemove --window " + window + " " + xy + " click 1");
-            return Catalogue.Until(() => w.Answers(w.Url + "index.cmd") == answers, 20);
-        }, 5);
+            using (WebClient client = new WebClient { Proxy = null }) client.DownloadString(url);
+            return true;
+        }
+        catch (WebException)
+        {
+            return false;
+        }
     }
 
     [Fact]
     public void StartsAtLaunchWhereSetAndStopsAndStartsFromTheWindow()
     {
-        using (WindowServer w = WindowServer.Start())
+        using (Catalogue c = new Catalogue())
         {
-            Assert.True(w.Answers(w.Url + "index.cmd"));
-            string window = w.Xdotool("search --sync --onlyvisible --name ^TitsHttp").Split('\n')[0];
-            for (int i = 0; i < 3; i++)
+            // TitsHttp reads Tits.ini beside itself, here the test host, as Tits writes it there.
+            string ini = System.IO.Path.Combine(Application.StartupPath, "Tits.ini");
+            string before = System.IO.File.Exists(ini) ? System.IO.File.ReadAllText(ini) : null;
+            System.IO.File.WriteAllText(ini, "DBPath=" + c.Db);
+            try
             {
-                Assert.True(Press(w, window, "122 14", false), "停止 " + i);
-                Assert.True(Press(w, window, "41 14", true), "開始 " + i);
+                Settings.Default.AutoStart = true;
+                Settings.Default.Port = Catalogue.FreePort();
+                string url = "http://localhost:" + Settings.Default.Port + "/index.cmd";
+                form = new MainForm();
+                form.Show();
+                Assert.True(Answers(url));
+                for (int i = 0; i < 3; i++)
+                {
+                    // The service stops only once it waits for a request: click again until it has.
+                    Assert.True(Catalogue.Until(() => { Click(form, "btnStop_Click"); return !Answers(url); }), "停止 " + i);
+                    Click(form, "btnStart_Click");
+                    Assert.True(Answers(url), "開始 " + i);
+                }
+            }
+            finally
+            {
+                if (before == null) System.IO.File.Delete(ini);
+                else System.IO.File.WriteAllText(ini, before);
             }
         }
     }
