@@ -137,8 +137,8 @@ namespace TitsHttp
 
                 Opened = false;
 
-                //スレッドを終了
-                thread.Abort();
+                //スレッドの終了を待つ（リスナを閉じたので待機は解ける。Abortでは通知の途中で止まり、次の開始が応答しなくなる）
+                thread.Join();
 
                 titsDb.Close();
             }
