@@ -939,6 +939,7 @@ namespace Tits
                     string[] categories = Document.titles.GetCategories();
                     if (selectMode == 0)
                     {
+                        ShowTreeView();
                         if (categories.Length > 0)
                         {
                             this.SelectTreeNode(categories[0], null);
@@ -1077,7 +1078,7 @@ namespace Tits
                     }
                     else
                     {
-                        string info = this.CurrentRecord.info;
+                        string info = this.tabControl1.SelectedIndex == 0 ? this.CurrentRecord.info : "";
                         // Only the list view tab has a current record, so the "#==" prefix check
                         // on info is gated to tab 0. An info field starting with "#==" marks an
                         // entry that is opened through the run-with dialog rather than directly.
