@@ -68,6 +68,12 @@ namespace Tits
 		/// </summary>
 		private void mnuOpenPlace_Click(object sender, EventArgs e)
 		{
+			// The query enables the toolbar button for the grid too: there it opens the grid row's place.
+			if (tabControl1.SelectedIndex == 1)
+			{
+				mnuGridOpenPlace_Click(sender, e);
+				return;
+			}
 			string path = CurrentRecord.path;
 
 			try

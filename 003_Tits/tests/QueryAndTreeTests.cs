@@ -165,6 +165,10 @@ public class QueryAndTreeTests : TitsFixture
 
         Run(() => F<ToolStripMenuItem>("mnuGridOpenPlace").PerformClick());
         Assert.Equal(dir, StartInfo.FileName);
+        // The toolbar's button, which the query enables, does the same (the list has no selection).
+        StartInfo.FileName = "";
+        Run(() => F<ToolStripButton>("btnOpenPlace").PerformClick());
+        Assert.Equal(dir, StartInfo.FileName);
     }
 
     [Fact]
