@@ -514,7 +514,7 @@ namespace Tits
 		{
 			try
 			{
-				this.process1.StartInfo.FileName = Application.StartupPath + "\\GVVC.exe";
+				this.process1.StartInfo.FileName = Path.Combine(Application.StartupPath, "GVVC.exe");
 				this.process1.StartInfo.UseShellExecute = true;
 				this.process1.StartInfo.Arguments = "";
 				this.process1.StartInfo.Verb = "";
@@ -534,12 +534,12 @@ namespace Tits
 			string arg = "";
 			try
 			{
-				process1.StartInfo.FileName = Application.StartupPath + "\\Access2007.exe";
+				process1.StartInfo.FileName = Path.Combine(Application.StartupPath, "Access2007.exe");
 				process1.StartInfo.UseShellExecute = true;
 				if( MessageBox.Show("TITSデータベースを開きますか?",
 					"確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes )
 				{
-					arg = Document.settings.DBPath;
+					arg = "\"" + Document.settings.DBPath + "\"";
 				}
                     
 				process1.StartInfo.Arguments = arg;
@@ -565,7 +565,7 @@ namespace Tits
         /// </summary>
         private void mnuToolRenameAll_Click(object sender, System.EventArgs e)
         {
-            this.process1.StartInfo.FileName = Application.StartupPath + "\\RenameAll.exe";
+            this.process1.StartInfo.FileName = Path.Combine(Application.StartupPath, "RenameAll.exe");
             if (File.Exists(this.process1.StartInfo.FileName))
             {
                 this.process1.StartInfo.Arguments = "";
@@ -727,7 +727,7 @@ namespace Tits
                         TitsHttp.StartInfo.WindowStyle = ProcessWindowStyle.Normal;
                     }
                     TitsHttp.StartInfo.WorkingDirectory = Application.StartupPath;
-                    TitsHttp.StartInfo.FileName = Application.StartupPath + "\\" + Properties.Resources.TitsHttp;
+                    TitsHttp.StartInfo.FileName = Path.Combine(Application.StartupPath, Properties.Resources.TitsHttp);
                     TitsHttp.Start();
                     this.mnuWebStartPause.Text = "リスナ停止";
                     this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerPause);

@@ -159,9 +159,9 @@ namespace Tits
 			{
 				try
 				{
-					// The whole command line goes into FileName, and Arguments is left as it
-					// stands from the previous launch.
-					process1.StartInfo.FileName = GetCommand(dialog.Command, dialog.Parameter1, dialog.Parameter2);
+					// The command is the file to start; its arguments are param1, the path and param2.
+					process1.StartInfo.FileName = dialog.Command;
+					process1.StartInfo.Arguments = GetCommand("", dialog.Parameter1, dialog.Parameter2);
 					process1.StartInfo.WorkingDirectory = dialog.WorkingDirectory;
 					process1.StartInfo.UseShellExecute = true;
 					process1.Start();

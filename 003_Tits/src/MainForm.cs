@@ -105,7 +105,7 @@ namespace Tits
 					}
 				}
 
-				Gv = Application.StartupPath + "\\Gvvb.exe";
+				Gv = Path.Combine(Application.StartupPath, "Gvvb.exe");
 
 				Document.nodeMarks = new TreeNodeMark();
 
@@ -192,7 +192,7 @@ namespace Tits
 				mnuToolGVVC.Visible = File.Exists(Application.StartupPath + "\\GVVC.exe");
 				mnuToolAccess2007.Visible = File.Exists(Application.StartupPath + "\\Access2007.exe");
 				mnuWeb.Visible = File.Exists(Application.StartupPath + "\\TitsHttp.exe");
-				btnWeb.Visible = mnuWeb.Visible;
+				btnWeb.Visible = mnuWeb.Available;
 				quickItems = new List<QuickLaunchItem>();
 				// Counted before ShowQuickLaunch adds its buttons, so it is the index where
 				// quick-launch buttons begin in toolStrip1.
@@ -211,7 +211,7 @@ namespace Tits
 					// their start state.
 					try
 					{
-						TitsHttp.StartInfo.FileName = Application.StartupPath + "\\" + Resources.TitsHttp;
+						TitsHttp.StartInfo.FileName = Path.Combine(Application.StartupPath, Resources.TitsHttp);
 						TitsHttp.Start();
 						mnuWebStartPause.Text = "リスナ停止";
 						mnuWebStartPause.Image = Resources.ListenerPause;
