@@ -1116,9 +1116,9 @@ namespace Tits
         }
         private void mnuEditDup_Click(object sender, EventArgs e)
         {
+            // The toolbar button stays enabled on the grid tab, where no list item may be selected.
+            if (CurrentRecord == null) return;
             DialogDuplicate dlg = new DialogDuplicate();
-            // CurrentRecord is null when nothing is selected, and this line then throws outside
-            // the try block.
             dlg.Author = CurrentRecord.author;
             if (dlg.ShowDialog() == DialogResult.OK)
             {

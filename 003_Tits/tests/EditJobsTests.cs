@@ -130,6 +130,7 @@ public class EditJobsTests : TitsFixture
     public void AnItemIsDuplicatedIntoAnotherCategoryAndGroupButNotIntoAnEmptyGroup()
     {
         StartWith(new object[] { 1, "A", "/a", "G", "C" });
+        Run(() => Click(form, "mnuEditDup_Click"));   // no item selected, as on the query grid: nothing happens
         Tree.SelectedNode = Tree.Nodes[0].Nodes[0];
         Select(0);
         Run(() => F<ToolStripButton>("btnDup").PerformClick(), f =>
