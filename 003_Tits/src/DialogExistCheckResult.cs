@@ -12,10 +12,22 @@ namespace Tits {
     public class DialogExistCheckResult : Dialog {
         private Label label1;
         private ListView listView1;
-        private Button btnClose;
 
         public DialogExistCheckResult() {
-            this.InitializeComponent();
+            this.Text = "存在チェックの結果";
+            this.ClientSize = new Size(684, 376);
+            this.label1 = new Label { Dock = DockStyle.Top, Height = 24, Padding = new Padding(8, 8, 8, 0) };
+            this.listView1 = new ListView { View = View.Details, FullRowSelect = true, Dock = DockStyle.Fill };
+            this.listView1.Columns.Add("主キー", 60);
+            this.listView1.Columns.Add("タイトル", 160);
+            this.listView1.Columns.Add("パス", 260);
+            this.listView1.Columns.Add("分類", 80);
+            this.listView1.Columns.Add("グループ", 80);
+            Button btnClose = new Button { Text = "閉じる", DialogResult = DialogResult.OK };
+            this.Controls.AddRange(new Control[] { this.listView1, this.label1,
+                new FlowLayoutPanel { Dock = DockStyle.Bottom, AutoSize = true, FlowDirection = FlowDirection.RightToLeft, Controls = { btnClose } } });
+            this.AcceptButton = btnClose;
+            this.Load += new EventHandler(this.DialogExistCheckResult_Load);
         }
 
         private void DialogExistCheckResult_Load(object sender, EventArgs e) {
@@ -40,35 +52,6 @@ namespace Tits {
             finally {
                 Cursor.Current = Cursors.Default;
             }
-        }
-
-        private void InitializeComponent() {
-            this.label1 = new Label();
-            this.listView1 = new ListView();
-            this.btnClose = new Button();
-            this.SuspendLayout();
-            this.label1.SetBounds(12, 12, 560, 14);
-            this.listView1.SetBounds(12, 32, 660, 300);
-            this.listView1.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
-            this.listView1.View = View.Details;
-            this.listView1.FullRowSelect = true;
-            this.listView1.Columns.Add("主キー", 60);
-            this.listView1.Columns.Add("タイトル", 160);
-            this.listView1.Columns.Add("パス", 260);
-            this.listView1.Columns.Add("分類", 80);
-            this.listView1.Columns.Add("グループ", 80);
-            this.btnClose.SetBounds(590, 340, 82, 28);
-            this.btnClose.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
-            this.btnClose.Text = "閉じる";
-            this.btnClose.DialogResult = DialogResult.OK;
-            this.AutoScaleDimensions = new SizeF(6F, 12F);
-            this.AutoScaleMode = AutoScaleMode.Font;
-            this.ClientSize = new Size(684, 376);
-            this.Controls.AddRange(new Control[] { this.label1, this.listView1, this.btnClose });
-            this.AcceptButton = this.btnClose;
-            this.Text = "存在チェックの結果";
-            this.Load += new EventHandler(this.DialogExistCheckResult_Load);
-            this.ResumeLayout(false);
         }
     }
 }

@@ -1,5 +1,4 @@
 using System;
-using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -10,13 +9,15 @@ namespace Tits {
     /// (SelectedItem).
     /// </summary>
     public class DialogNodePosition : Dialog {
-        private IContainer components;
         private ListBox listBox1;
         private OKCancel okCancel1;
-        private ErrorProvider errorProvider1;
 
         public DialogNodePosition(int level, string category) {
-            this.InitializeComponent();
+            this.ClientSize = new Size(296, 284);
+            // 右の余白はエラーのアイコンの場所
+            this.Padding = new Padding(12, 12, 24, 0);
+            this.listBox1 = new ListBox { Sorted = true, Dock = DockStyle.Fill };
+            this.listBox1.DoubleClick += new EventHandler(this.listBox1_DoubleClick);
             if (level == 0) {
                 this.Text = "分類の位置";
                 foreach (string s in Document.titles.GetCategories()) {
@@ -29,19 +30,8 @@ namespace Tits {
                     this.listBox1.Items.Add(s == "" ? "(null)" : s);
                 }
             }
-            this.okCancel1.OnButtonClick += new OKCancel.OKCancelDelegate((buttons) => {
-                if (buttons == OKCancel.Buttons.OK) {
-                    errorProvider1.Clear();
-                    if (listBox1.SelectedIndex < 0) {
-                        errorProvider1.SetError(listBox1, "ノードが選択されていません。");
-                        return;
-                    }
-                    this.DialogResult = DialogResult.OK;
-                }
-                else {
-                    this.DialogResult = DialogResult.Cancel;
-                }
-            });
+            this.Controls.Add(this.listBox1);
+            this.okCancel1 = AddOKCancel(() => listBox1.SelectedIndex >= 0 || Reject(listBox1, "ノードが選択されていません。"));
         }
 
         public string SelectedItem {
@@ -52,31 +42,6 @@ namespace Tits {
             if (listBox1.SelectedIndex >= 0) {
                 this.DialogResult = DialogResult.OK;
             }
-        }
-
-        protected override void Dispose(bool disposing) {
-            if (disposing && (components != null)) {
-                components.Dispose();
-            }
-            base.Dispose(disposing);
-        }
-
-        private void InitializeComponent() {
-            this.components = new Container();
-            this.listBox1 = new ListBox();
-            this.okCancel1 = new OKCancel();
-            this.errorProvider1 = new ErrorProvider(this.components);
-            this.SuspendLayout();
-            this.listBox1.SetBounds(12, 12, 260, 220);
-            this.listBox1.Sorted = true;
-            this.listBox1.DoubleClick += new EventHandler(this.listBox1_DoubleClick);
-            this.okCancel1.SetBounds(68, 238, 210, 41);
-            this.errorProvider1.ContainerControl = this;
-            this.AutoScaleDimensions = new SizeF(6F, 12F);
-            this.AutoScaleMode = AutoScaleMode.Font;
-            this.ClientSize = new Size(296, 284);
-            this.Controls.AddRange(new Control[] { this.listBox1, this.okCancel1 });
-            this.ResumeLayout(false);
         }
     }
 }

@@ -1,4 +1,3 @@
-using System;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -12,10 +11,11 @@ namespace Tits {
         private OKCancel okCancel1;
 
         public DialogWeb() {
-            this.InitializeComponent();
-            this.okCancel1.OnButtonClick += new OKCancel.OKCancelDelegate((buttons) => {
-                this.DialogResult = (buttons == OKCancel.Buttons.OK) ? DialogResult.OK : DialogResult.Cancel;
-            });
+            this.Text = "リスナ設定";
+            this.ClientSize = new Size(340, 120);
+            this.chkAutoStart = AddRow("", new CheckBox { Text = "TITS の起動時にリスナを開始する" });
+            this.chkMinimized = AddRow("", new CheckBox { Text = "リスナを最小化して起動する" });
+            this.okCancel1 = AddOKCancel(() => true);
         }
 
         public bool WebAutoStart {
@@ -26,24 +26,6 @@ namespace Tits {
         public bool StartWithMinimized {
             get { return chkMinimized.Checked; }
             set { chkMinimized.Checked = value; }
-        }
-
-        private void InitializeComponent() {
-            this.chkAutoStart = new CheckBox();
-            this.chkMinimized = new CheckBox();
-            this.okCancel1 = new OKCancel();
-            this.SuspendLayout();
-            this.chkAutoStart.SetBounds(20, 16, 300, 20);
-            this.chkAutoStart.Text = "TITS の起動時にリスナを開始する";
-            this.chkMinimized.SetBounds(20, 44, 300, 20);
-            this.chkMinimized.Text = "リスナを最小化して起動する";
-            this.okCancel1.SetBounds(118, 76, 210, 41);
-            this.AutoScaleDimensions = new SizeF(6F, 12F);
-            this.AutoScaleMode = AutoScaleMode.Font;
-            this.ClientSize = new Size(340, 120);
-            this.Controls.AddRange(new Control[] { this.chkAutoStart, this.chkMinimized, this.okCancel1 });
-            this.Text = "リスナ設定";
-            this.ResumeLayout(false);
         }
     }
 }

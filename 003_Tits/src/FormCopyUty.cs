@@ -19,7 +19,6 @@ namespace Tits {
         private CheckBox chkOverwrite;
         private Label label2;
         private ListBox listBox1;
-        private FolderBrowserDialog folderBrowserDialog1;
 
         public FormCopyUty() {
             this.InitializeComponent();
@@ -37,13 +36,6 @@ namespace Tits {
 
         private static string TargetFile {
             get { return Application.UserAppDataPath + "\\" + Resources.CopyTarget; }
-        }
-
-        private void btnBrowse_Click(object sender, EventArgs e) {
-            folderBrowserDialog1.SelectedPath = cmbTarget.Text;
-            if (folderBrowserDialog1.ShowDialog() == DialogResult.OK) {
-                cmbTarget.Text = folderBrowserDialog1.SelectedPath;
-            }
         }
 
         private void Target_DragOver(object sender, DragEventArgs e) {
@@ -122,11 +114,10 @@ namespace Tits {
         private void InitializeComponent() {
             this.label1 = new Label();
             this.cmbTarget = new ComboBox();
-            this.btnBrowse = new Button();
+            this.btnBrowse = Dialog.BrowseButton(this.cmbTarget, new FolderBrowserDialog());
             this.chkOverwrite = new CheckBox();
             this.label2 = new Label();
             this.listBox1 = new ListBox();
-            this.folderBrowserDialog1 = new FolderBrowserDialog();
             this.SuspendLayout();
             this.label1.SetBounds(12, 15, 70, 14);
             this.label1.Text = "コピー先";
@@ -134,8 +125,6 @@ namespace Tits {
             this.cmbTarget.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
             this.btnBrowse.SetBounds(394, 10, 76, 23);
             this.btnBrowse.Anchor = AnchorStyles.Top | AnchorStyles.Right;
-            this.btnBrowse.Text = "参照...";
-            this.btnBrowse.Click += new EventHandler(this.btnBrowse_Click);
             this.chkOverwrite.SetBounds(86, 38, 300, 20);
             this.chkOverwrite.Text = "同名のファイルを上書きする";
             this.label2.SetBounds(12, 64, 458, 14);

@@ -12,12 +12,19 @@ namespace Tits {
         public UpdateInfo OnUpdateInfo;
 
         private TextBox txtContent;
-        private Panel panel1;
-        private Button btnSave;
-        private Button btnClose;
 
         public FormInfomation() {
-            this.InitializeComponent();
+            this.Text = "情報";
+            this.ClientSize = new Size(520, 360);
+            this.ShowInTaskbar = false;
+            this.txtContent = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Both, WordWrap = false };
+            Button btnSave = new Button { Text = "保存" };
+            Button btnClose = new Button { Text = "閉じる" };
+            btnSave.Click += new EventHandler(this.btnSave_Click);
+            btnClose.Click += new EventHandler(this.btnClose_Click);
+            this.Controls.Add(this.txtContent);
+            this.Controls.Add(new FlowLayoutPanel { Dock = DockStyle.Bottom, AutoSize = true, Controls = { btnSave, btnClose } });
+            this.FormClosing += new FormClosingEventHandler(this.FormInfomation_FormClosing);
         }
 
         public string Content {
@@ -45,39 +52,6 @@ namespace Tits {
                 e.Cancel = true;
                 this.Visible = false;
             }
-        }
-
-        private void InitializeComponent() {
-            this.txtContent = new TextBox();
-            this.panel1 = new Panel();
-            this.btnSave = new Button();
-            this.btnClose = new Button();
-            this.panel1.SuspendLayout();
-            this.SuspendLayout();
-            this.txtContent.Dock = DockStyle.Fill;
-            this.txtContent.Multiline = true;
-            this.txtContent.ScrollBars = ScrollBars.Both;
-            this.txtContent.WordWrap = false;
-            this.panel1.Dock = DockStyle.Bottom;
-            this.panel1.Height = 40;
-            this.panel1.Controls.AddRange(new Control[] { this.btnSave, this.btnClose });
-            this.btnSave.SetBounds(8, 6, 82, 28);
-            this.btnSave.Text = "保存";
-            this.btnSave.Click += new EventHandler(this.btnSave_Click);
-            this.btnClose.SetBounds(96, 6, 82, 28);
-            this.btnClose.Text = "閉じる";
-            this.btnClose.Click += new EventHandler(this.btnClose_Click);
-            this.AutoScaleDimensions = new SizeF(6F, 12F);
-            this.AutoScaleMode = AutoScaleMode.Font;
-            this.ClientSize = new Size(520, 360);
-            this.Controls.Add(this.txtContent);
-            this.Controls.Add(this.panel1);
-            this.ShowInTaskbar = false;
-            this.Text = "情報";
-            this.FormClosing += new FormClosingEventHandler(this.FormInfomation_FormClosing);
-            this.panel1.ResumeLayout(false);
-            this.ResumeLayout(false);
-            this.PerformLayout();
         }
     }
 }
