@@ -553,6 +553,10 @@ namespace TitsHttp
                     SendText(response, outputStr);
                     break;
 
+                default:
+                    SendText(response, outputStr);
+                    break;
+
             }//switch
 
         }//DoCommand(InputClass input, HttpListenerResponse response)
@@ -628,7 +632,8 @@ namespace TitsHttp
                         case "tag":
                             //等値検索
                             val = ConvSystemString(paras[key]);
-                            if (val == "")
+                            int tagNo;
+                            if (int.TryParse(val, out tagNo))
                             {
                                 if (flag)
                                 {
@@ -636,7 +641,7 @@ namespace TitsHttp
                                 }
                                 qstr.Append(key);
                                 qstr.Append("=");
-                                qstr.Append(val);
+                                qstr.Append(tagNo);
                                 flag = true;
                             }
                             break;
@@ -830,11 +835,15 @@ namespace TitsHttp
                     return;
                 }
 
-                if (IsImageFile(path))
+                if (IsImageFile(path) && System.IO.File.Exists(path))
                 {
                     output.OutputBinary(path);
+                    return;
                 }
             }
+
+            //表示できるファイルがない場合も、Null.jpgを返す
+            output.OutputBinary(Application.StartupPath + @"\" + "Null.jpg");
         }//DoImage(InputClass input)
         
         internal string DoIndex(HttpListenerResponse response)

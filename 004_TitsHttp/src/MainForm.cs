@@ -128,8 +128,14 @@ namespace TitsHttp
         private void notifyIcon1_DoubleClick(object sender, EventArgs e)
         {
             notifyIcon1.Visible = false;
-            Show();
+            //Monoは最小化のままのウィンドウを表示すると再び最小化する：状態を戻し、ウィンドウマネージャの応答を待ってから表示する
             WindowState = FormWindowState.Normal;
+            for (int i = 0; i < 50 && WindowState == FormWindowState.Minimized; i++)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
+            Show();
         }
 
         private void MainForm_FormClosing(object sender, FormClosingEventArgs e)

@@ -46,6 +46,7 @@ public class Catalogue : IDisposable
             new object[] { 6, "サイト", "http://example.invalid/", "佐藤", "文書", "", 3, 20240630 },
             new object[] { 7, "その他", P("other.zip"), "佐藤", "文書", "", 0, 20240705 },
             new object[] { 8, "開けない", P("other.bin"), "佐藤", "文書", "", 0, 20240805 },
+            new object[] { 9, "消えた", P("gone.jpg"), "佐藤", "雑", "", 0, 20241005 },
         };
         using (SqliteConnection c = new SqliteConnection("Data Source=" + Db))
         {
@@ -60,6 +61,9 @@ public class Catalogue : IDisposable
                 foreach (object v in row) cmd.Parameters.Add(new SqliteParameter { Value = v });
                 cmd.ExecuteNonQuery();
             }
+            cmd.Parameters.Clear();
+            cmd.CommandText = "UPDATE titles SET tag = 5 WHERE n IN (2, 4)";
+            cmd.ExecuteNonQuery();
         }
     }
 

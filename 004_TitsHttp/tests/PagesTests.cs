@@ -51,6 +51,7 @@ public class PagesTests : IClassFixture<Server>
         Assert.Contains("<td>" + new System.Uri(s.Url).Port + "</td>", config);
         Assert.Contains("Data Source=" + s.Db, config);
         Assert.Equal("エラー", Title(Get("nosuch")));
+        Assert.Equal("エラー", Title(Get("zzz.cmd")));
     }
 
     [Fact]
@@ -62,6 +63,7 @@ public class PagesTests : IClassFixture<Server>
         Assert.Equal("2,3,6,7,8", Keys(Query("category", "文")));
         Assert.Equal("1,4,5", Keys(Query("author", "山")));
         Assert.Equal("4,5", Keys(Query("type", "1")));
+        Assert.Equal("2,4", Keys(Query("tag", "5")));
         Assert.Equal("1,2", Keys(Query("info", "info")));
         Assert.Equal("4", Keys(Query("path", s.P("i"))));
         Assert.Equal("2,3,4", Keys(Query("date1", "20240201", "date2", "20240430")));
@@ -116,7 +118,9 @@ public class PagesTests : IClassFixture<Server>
         Assert.Equal("image/jpeg", r.Content.Headers.ContentType.MediaType);
         Assert.Equal(File.ReadAllBytes(s.P("a.jpg")), r.Content.ReadAsByteArrayAsync().Result);
         Assert.Equal(File.ReadAllBytes(s.P("imgs/2.jpg")), s.Client.GetByteArrayAsync(s.Url + "image.cmd?" + B64(s.P("imgs/2.jpg"))).Result);
-        Assert.Equal(File.ReadAllBytes(Path.Combine(SuiteOut, "Null.jpg")), s.Client.GetByteArrayAsync(s.Url + "image.cmd?99").Result);
+        byte[] none = File.ReadAllBytes(Path.Combine(SuiteOut, "Null.jpg"));
+        // A key with no title, a title whose file is gone, a path to a file that is no image.
+        foreach (string q in new[] { "99", "9", B64(s.P("t.txt")) }) Assert.Equal(none, s.Client.GetByteArrayAsync(s.Url + "image.cmd?" + q).Result);
     }
 
     [Fact]

@@ -110,4 +110,30 @@ public class WindowTests : IDisposable
         Assert.Equal("8088 /srv/home", shown);
         Assert.Equal(8088, Settings.Default.Port);
     }
+
+    [Fact]
+    public void MinimisedToTheTrayAndBackByDoubleClick()
+    {
+        // Only a window manager minimises a window: one runs on this display for the test.
+        using (System.Diagnostics.Process wm = System.Diagnostics.Process.Start("openbox", "--sm-disable"))
+        {
+            try
+            {
+                Settings.Default.UseIconTray = true;
+                form = new MainForm();
+                form.Show();
+                NotifyIcon icon = Get<NotifyIcon>(form, "notifyIcon1");
+                Assert.True(Catalogue.Until(() => { form.WindowState = FormWindowState.Minimized; Application.DoEvents(); return icon.Visible; }));
+                Assert.False(form.Visible);
+                Click(form, "notifyIcon1_DoubleClick");
+                Catalogue.Until(() => { Application.DoEvents(); return false; }, 10);
+                Assert.True(form.Visible && !icon.Visible);
+                Assert.Equal(FormWindowState.Normal, form.WindowState);
+            }
+            finally
+            {
+                wm.Kill();
+            }
+        }
+    }
 }
