@@ -34,9 +34,6 @@ namespace Tits {
                 return true;
             });
             this.txtCSV.BringToFront();
-            Button btnPaste = new Button { Text = "貼り付け", Location = new Point(8, 6), AutoSize = true };
-            btnPaste.Click += (sender, e) => this.txtCSV.Paste();
-            this.okCancel.Parent.Controls.Add(btnPaste);
         }
 
         /// <summary>登録する行 (空行を除く)</summary>

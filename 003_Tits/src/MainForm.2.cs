@@ -791,6 +791,7 @@ namespace Tits
                             ToolStripButton button = (ToolStripButton)sender;
                             process1.StartInfo.FileName = button.Name;
                             process1.StartInfo.Arguments = "";
+                            process1.StartInfo.Verb = "";
                             process1.StartInfo.WorkingDirectory = Path.GetDirectoryName(button.Name);
                             process1.StartInfo.UseShellExecute = true;
                             process1.Start();
@@ -981,6 +982,7 @@ namespace Tits
                     process1.StartInfo.FileName = path;
                     process1.StartInfo.UseShellExecute = true;
                     process1.StartInfo.Arguments = "";
+                    process1.StartInfo.Verb = "";
 
                     process1.Start();
                 }

@@ -569,6 +569,7 @@ namespace Tits
             if (File.Exists(this.process1.StartInfo.FileName))
             {
                 this.process1.StartInfo.Arguments = "";
+                this.process1.StartInfo.Verb = "";
                 this.process1.StartInfo.UseShellExecute = true;
                 this.process1.StartInfo.WorkingDirectory = Application.StartupPath;
                 this.process1.Start();
@@ -998,6 +999,7 @@ namespace Tits
                 string path = this.listView1.SelectedItems[0].SubItems[2].Text;
                 this.process1.StartInfo.FileName = path;
                 this.process1.StartInfo.WorkingDirectory = Path.GetDirectoryName(path);
+                this.process1.StartInfo.Arguments = "";
                 this.process1.StartInfo.Verb = "edit";
                 this.process1.Start();
             }

@@ -86,6 +86,7 @@ namespace Tits
 					current_folder = System.IO.Path.GetDirectoryName(path);
 				}
 				process1.StartInfo.FileName = current_folder;
+				process1.StartInfo.Arguments = "";
 				process1.StartInfo.Verb = "";
 				process1.StartInfo.UseShellExecute = true;
 				process1.Start();
@@ -133,6 +134,8 @@ namespace Tits
 					{
 						// File, open with associated app.
 						process1.StartInfo.FileName = path;
+						process1.StartInfo.Arguments = "";
+						process1.StartInfo.Verb = "";
 						process1.Start();
 					}
 					else
@@ -168,6 +171,7 @@ namespace Tits
 					// The command is the file to start; its arguments are param1, the path and param2.
 					process1.StartInfo.FileName = dialog.Command;
 					process1.StartInfo.Arguments = GetCommand("", dialog.Parameter1, dialog.Parameter2);
+					process1.StartInfo.Verb = "";
 					process1.StartInfo.WorkingDirectory = dialog.WorkingDirectory;
 					process1.StartInfo.UseShellExecute = true;
 					process1.Start();
@@ -258,6 +262,7 @@ namespace Tits
 				process1.StartInfo.FileName = System.Environment.GetEnvironmentVariable("ProgramFiles")
 					+ "\\Hidemaru\\Hidemaru.exe";
 				process1.StartInfo.Arguments = "\"" + CurrentRecord.path + "\"";
+				process1.StartInfo.Verb = "";
 				process1.Start();
 			}
 			catch (Exception x)
@@ -287,6 +292,7 @@ namespace Tits
 				process1.StartInfo.FileName = file;
 				process1.StartInfo.UseShellExecute = true;
 				process1.StartInfo.Arguments = "";
+				process1.StartInfo.Verb = "";
 				process1.Start();
 			}
 			catch (Exception x)
@@ -390,6 +396,7 @@ namespace Tits
 					current_folder = System.IO.Path.GetDirectoryName(path);
 				}
 				process1.StartInfo.FileName = current_folder;
+				process1.StartInfo.Arguments = "";
 				process1.StartInfo.Verb = "";
 				process1.StartInfo.UseShellExecute = true;
 				process1.Start();

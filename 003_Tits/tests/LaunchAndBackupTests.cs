@@ -233,7 +233,7 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
     }
 
     [Fact]
-    public void OpenPlaceEditAndTheEditorReachTheirPrograms()
+    public void OpenPlaceEditAndTheEditorReachTheirProgramsWithOnlyTheirOwnArgumentsAndVerb()
     {
         string programFiles = Environment.GetEnvironmentVariable("ProgramFiles");
         Directory.CreateDirectory(Path.Combine(dir, "Hidemaru"));
@@ -245,15 +245,24 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
             File.WriteAllText(path, "");
             StartWith(Rec(1, "Note", path));
             Select("Note");
+            // Every launcher shares process1: each one after another starts with its own arguments and verb.
+            Action runCommand = () => Run(() => Button("btnRunWith2").PerformClick(), f =>
+            {
+                Get<TextBox>(f, "txtCommand").Text = "/bin/true";
+                Get<TextBox>(f, "txtParameter1").Text = "-x";
+                Press(f);
+            });
+            runCommand();
             Run(() => Button("btnOpenPlace").PerformClick());   // Mono hands no folder to a desktop opener
-            Assert.Equal(dir, Started.FileName);
+            Assert.Equal(new[] { dir, "", "" }, new[] { Started.FileName, Started.Arguments, Started.Verb });
+            runCommand();
             Run(() => Button("btnEdit").PerformClick());
-            Assert.Equal(new[] { path, "edit" }, new[] { Started.FileName, Started.Verb });
+            Assert.Equal(new[] { path, "", "edit" }, new[] { Started.FileName, Started.Arguments, Started.Verb });
 
             Assert.True(Menu("mnuOpenWithHidemaru").Available);
             Run(() => Menu("mnuOpenWithHidemaru").PerformClick());
             Assert.Empty(Messages);
-            Assert.Equal(new[] { dir + "\\Hidemaru\\Hidemaru.exe", "\"" + path + "\"" }, new[] { Started.FileName, Started.Arguments });
+            Assert.Equal(new[] { dir + "\\Hidemaru\\Hidemaru.exe", "\"" + path + "\"", "" }, new[] { Started.FileName, Started.Arguments, Started.Verb });
         }
         finally
         {
