@@ -27,6 +27,19 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
     static void Press(Form f) { Call(Get<OKCancel>(f, "okCancel1"), "btnOK_Click", null, EventArgs.Empty); }
     static string Beside(string name) { return Path.Combine(Application.StartupPath, name); }
 
+    /// <summary>Fills in the run-a-command dialog that the button opens, for /bin/true, and presses OK.</summary>
+    void RunCommand(string button, string parameter1, string parameter2 = "", string workingDirectory = "")
+    {
+        Run(() => Button(button).PerformClick(), f =>
+        {
+            Get<TextBox>(f, "txtCommand").Text = "/bin/true";
+            Get<TextBox>(f, "txtParameter1").Text = parameter1;
+            Get<TextBox>(f, "txtParameter2").Text = parameter2;
+            Get<TextBox>(f, "txtWorkingDirectory").Text = workingDirectory;
+            Press(f);
+        });
+    }
+
     static TitleClass.TitleRecord Rec(int n, string caption, string path, int type = 0, string info = "", string category = "C")
     {
         return new TitleClass.TitleRecord { n = n, caption = caption, path = path, type = type, info = info, author = "G", category = category };
@@ -187,14 +200,7 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
         }
 
         Select("Hash");
-        Run(() => Button("btnRun").PerformClick(), f =>
-        {
-            Get<TextBox>(f, "txtCommand").Text = "/bin/true";
-            Get<TextBox>(f, "txtParameter1").Text = "-a ";
-            Get<TextBox>(f, "txtParameter2").Text = " -z";
-            Get<TextBox>(f, "txtWorkingDirectory").Text = pics;
-            Press(f);
-        });
+        RunCommand("btnRun", "-a ", " -z", pics);
         Assert.Empty(Messages);
         Assert.Equal(new[] { "/bin/true", "-a \"" + data + "\" -z", pics }, new[] { Started.FileName, Started.Arguments, Started.WorkingDirectory });
     }
@@ -220,14 +226,7 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
         string path = Path.Combine(dir, "my file.txt");
         StartWith(Rec(1, "A", path));
         Select("A");
-        Run(() => Button("btnRunWith2").PerformClick(), f =>
-        {
-            Get<TextBox>(f, "txtCommand").Text = "/bin/true";
-            Get<TextBox>(f, "txtParameter1").Text = "-a";
-            Get<TextBox>(f, "txtParameter2").Text = "-z";
-            Get<TextBox>(f, "txtWorkingDirectory").Text = dir;
-            Press(f);
-        });
+        RunCommand("btnRunWith2", "-a", "-z", dir);
         Assert.Empty(Messages);
         Assert.Equal(new[] { "/bin/true", "-a \"" + path + "\" -z", dir }, new[] { Started.FileName, Started.Arguments, Started.WorkingDirectory });
     }
@@ -246,16 +245,10 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
             StartWith(Rec(1, "Note", path));
             Select("Note");
             // Every launcher shares process1: each one after another starts with its own arguments and verb.
-            Action runCommand = () => Run(() => Button("btnRunWith2").PerformClick(), f =>
-            {
-                Get<TextBox>(f, "txtCommand").Text = "/bin/true";
-                Get<TextBox>(f, "txtParameter1").Text = "-x";
-                Press(f);
-            });
-            runCommand();
+            RunCommand("btnRunWith2", "-x");
             Run(() => Button("btnOpenPlace").PerformClick());   // Mono hands no folder to a desktop opener
             Assert.Equal(new[] { dir, "", "" }, new[] { Started.FileName, Started.Arguments, Started.Verb });
-            runCommand();
+            RunCommand("btnRunWith2", "-x");
             Run(() => Button("btnEdit").PerformClick());
             Assert.Equal(new[] { path, "", "edit" }, new[] { Started.FileName, Started.Arguments, Started.Verb });
 
