@@ -43,12 +43,12 @@ Public Class DialogAddTits
         Try
             'TITS.iniを読み込む場合と設定から読み込む場合
             If File.Exists(Application.StartupPath & "\Tits.ini") Then
-                ' Only the text between the first and second '=' is used. For example,
+                ' Only the text after the first '=', up to a second '=' or the line's end, is used. For example,
                 ' "path=C:\a.mdb" gives "C:\a.mdb".
                 Dim Lines As String = File.ReadAllText(Application.StartupPath & "\Tits.ini")
                 Dim Columns As Char() = New Char() {"="c}
                 Dim Words As String() = Lines.Split(Columns)
-                dbpath = Words(1)
+                dbpath = Words(1).Split(New Char() {ControlChars.Cr, ControlChars.Lf})(0)
                 ' The path is saved to the settings so later runs without Tits.ini open the same
                 ' database.
                 My.Settings("TitsPath") = dbpath
@@ -117,7 +117,7 @@ Public Class DialogAddTits
             ' Reading Record twice uses up two numbers. If the number cannot be fetched, n is -1.
             rec.n = GetNumber() 'ラストナンバーの取得
             rec.caption = txtTitle.Text
-            If chkDirectory.Checked Then
+            If chkDirectory.Checked AndAlso File.Exists(txtPath.Text) Then
                 Dim f As New FileInfo(txtPath.Text)
                 rec.path = f.DirectoryName   'ファイルならディレクトリ名とする
             Else
@@ -198,15 +198,17 @@ Public Class DialogAddTits
         ' Record is read only after all checks pass, so a rejected form uses no record number.
         Dim rec As TitsRecord = Me.Record
 
-        ' When n is not positive, no row is inserted, but the dialog still closes with OK.
+        ' When n is not positive or the insert fails, no row is inserted and the dialog stays open.
         If rec.n > 0 Then
-            Insert(rec)
+            If Not Insert(rec) Then Return
             ' Contains is case-sensitive, so text that differs only in case is inserted as a new
             ' category.
             If Me.cmbCategory.Items.Contains(Me.cmbCategory.Text) = False Then
                 Me.cmbCategory.Items.Add(Me.cmbCategory.Text)
                 InsertCategory(Me.cmbCategory.Text)
             End If
+        Else
+            Return
         End If
 
         Me.DialogResult = DialogResult.OK
@@ -259,7 +261,7 @@ Public Class DialogAddTits
 
     End Function
 
-    Private Sub Insert(ByVal rec As TitsRecord)
+    Private Function Insert(ByVal rec As TitsRecord) As Boolean
 
         ' OLE DB matches ? placeholders by position and ignores parameter names. The AddWithValue
         ' calls must follow the column order of titles.
@@ -285,11 +287,13 @@ Public Class DialogAddTits
             Else
                 MessageBox.Show("データの登録に失敗しました。", "エラー")
             End If
+            Return res > 0
         Catch ex As Exception
             MessageBox.Show("例外を検出。データの登録に失敗しました。", "エラー")
+            Return False
         End Try
 
-    End Sub
+    End Function
 
     Private Sub InsertCategory(ByVal cat As String)
 
@@ -406,9 +410,10 @@ Public Class DialogAddTits
             If cmbCategory.SelectedItem IsNot Nothing Then cmbCategory.Text = cmbCategory.SelectedItem.ToString
             txtInfo.Text = tmpData.info
             txtTag.Text = tmpData.tag.ToString
+            chkDirectory.Checked = False
             cmbType.SelectedIndex = tmpData.type
-            ' Setting the check box raises CheckedChanged, which selects index 1 again. A template
-            ' of type 0 never clears the box.
+            ' Setting the check box raises CheckedChanged, which selects index 1 again. The box is
+            ' cleared before the type is set, so a template of another type leaves it clear.
             If cmbType.SelectedIndex = 1 Then chkDirectory.Checked = True
         End If
 

@@ -174,9 +174,11 @@ Public Class GvvbTests
 
     <Fact>
     Public Sub RegistersAnImageAndItsFolderIntoATitsDatabase()
-        ' Tits writes Tits.ini beside the programs (here the test host); the dialog opens the database it names.
+        ' Tits writes Tits.ini beside the programs (here the test host); the dialog opens the database it names
+        ' on its line, and keeps that path in the settings.
         If File.Exists(ini) Then iniBefore = File.ReadAllText(ini)
-        File.WriteAllText(ini, "DBPath=" & db)
+        File.WriteAllText(ini, "DBPath=" & db & vbCrLf & "Version=1.0.0.0" & vbCrLf)
+        Settings.TitsPath = ""
         iniWritten = True
         Settings.NotShowUseTits = True
         Settings("Access2007") = True
@@ -203,6 +205,7 @@ Public Class GvvbTests
         Dim today As String = Date.Today.ToString("yyyyMMdd")
         Assert.Equal({"1|A|" & a & "|" & a & "|G|新分類||0|0|" & today}, Rows("SELECT * FROM titles"))
         Assert.Equal({"写真", "新分類"}, Rows("SELECT * FROM categories"))
+        Assert.Equal(db, Settings.TitsPath)
 
         ' The template saved above fills the next dialog; the folder of the image is registered.
         Run(Sub() Click(form.mnuRegister),
@@ -219,6 +222,18 @@ Public Class GvvbTests
         Assert.Equal("2|A|" & dir & "|" & a & "|G|写真||1|0|" & today, Rows("SELECT * FROM titles").Last())
         Assert.Equal({"3"}, Rows("SELECT n FROM pknumber"))
         Assert.Equal(2, Rows("SELECT * FROM categories").Count)
+
+        ' A path that already names a folder is registered as it is.
+        Run(Sub() Click(form.mnuRegister),
+            Sub(f)
+                Dim d As DialogAddTits = CType(f, DialogAddTits)
+                d.btnTmpLoad.PerformClick()
+                d.cmbCategory.SelectedItem = "写真"
+                d.Path = dir
+                d.chkDirectory.Checked = True
+                d.OK_Button.PerformClick()
+            End Sub)
+        Assert.Equal("3|A|" & dir & "|" & a & "|G|写真||1|0|" & today, Rows("SELECT * FROM titles").Last())
     End Sub
 
     <Fact>
