@@ -102,7 +102,8 @@ Public Class DialogFavorites
             obj.Text = obj2.title
             obj.SubItems.Add(obj2.path)
             obj.SubItems.Add(obj2.image)
-            If obj2.image = "" Then
+            ' An image deleted or moved since it was chosen gets the placeholder too.
+            If obj2.image = "" OrElse Not IO.File.Exists(obj2.image) Then
                 obj.ImageIndex = 0
             Else
                 ImageList1.Images.Add(Image.FromFile(obj2.image))
@@ -132,6 +133,13 @@ Public Class DialogFavorites
         End If
         Me.mnuSelect.Enabled = f
         mnuRemove.Enabled = f
+    End Sub
+
+    ''' <summary>
+    ''' The Delete shortcut works with the menu closed, and mnuRemove_Click checks the selection.
+    ''' </summary>
+    Private Sub ContextMenuStrip1_Closed(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs) Handles ContextMenuStrip1.Closed
+        mnuRemove.Enabled = True
     End Sub
 
     Private Sub ListView1_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseDoubleClick

@@ -112,7 +112,8 @@ Public Class FavoritesClass
                 If xr.IsStartElement("title") Then
                     temp = xr.ReadString()
                     fi.title = temp
-                    xr.ReadEndElement()
+                    ' An empty title is written as <title />, which has no end tag to read.
+                    If xr.IsEmptyElement Then xr.Read() Else xr.ReadEndElement()
                 End If
                 xr.ReadEndElement()
                 Add(fi)

@@ -123,6 +123,8 @@ Public Class GvvbTests
 
     <Fact>
     Public Sub FavouritesAreAddedRemovedShownSelectedAndKeptAcrossARestart()
+        Dim notes As String = Path.Combine(dir, "notes")
+        File.WriteAllText(notes, "")
         Start(b)
         Dim add As Func(Of String, String, String, Action(Of Form)) =
             Function(p, image, title) _
@@ -138,10 +140,11 @@ Public Class GvvbTests
             addCurrent, add(Nothing, a, "Bee"),
             addCurrent, add(Path.Combine(dir, "none.jpg"), "", ""),
             addCurrent, add(dir, "", ""),
+            addCurrent, add(notes, c, ""),
             Sub(f)
                 Dim fav As DialogFavorites = CType(f, DialogFavorites)
                 Dim list As ListView = fav.ListView1
-                Assert.Equal({"Bee", Path.GetDirectoryName(dir)}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal({"Bee", Path.GetDirectoryName(dir), ""}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.Equal(1, list.Items(0).ImageIndex)
                 Assert.Equal(0, list.Items(1).ImageIndex)
                 Click(fav.mnuDetailView)
@@ -152,7 +155,7 @@ Public Class GvvbTests
                 Assert.Equal(View.LargeIcon, list.View)
                 list.Items(1).Selected = True
                 Click(fav.mnuRemove)
-                Assert.Equal(1, list.Items.Count)
+                Assert.Equal(2, list.Items.Count)
                 Click(fav.mnuClose)
             End Sub)
         Assert.Equal({"不正なパスが指定されました。"}, Messages)
@@ -160,12 +163,16 @@ Public Class GvvbTests
         form.Close()
         Assert.True(File.Exists(favorites))
 
+        ' The untitled favourite is read back after the restart; its image, since deleted, gives the placeholder.
+        File.Delete(c)
+
         Start(a)
         Run(Sub() Click(form.mnuFavorites),
             Sub(f)
                 Dim fav As DialogFavorites = CType(f, DialogFavorites)
-                Assert.Equal({"Bee|" & b & "|" & a}, fav.ListView1.Items.Cast(Of ListViewItem).Select(
+                Assert.Equal({"Bee|" & b & "|" & a, "|" & notes & "|" & c}, fav.ListView1.Items.Cast(Of ListViewItem).Select(
                     Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))))
+                Assert.Equal(0, fav.ListView1.Items(1).ImageIndex)
                 fav.ListView1.Items(0).Selected = True
                 Click(fav.mnuSelect)
             End Sub)
