@@ -123,6 +123,8 @@ Public Class GvvbTests
 
     <Fact>
     Public Sub FavouritesAreAddedRemovedShownSelectedAndKeptAcrossARestart()
+        Dim notes As String = Path.Combine(dir, "notes")
+        File.WriteAllText(notes, "")
         Start(b)
         Dim add As Func(Of String, String, String, Action(Of Form)) =
             Function(p, image, title) _
@@ -138,10 +140,11 @@ Public Class GvvbTests
             addCurrent, add(Nothing, a, "Bee"),
             addCurrent, add(Path.Combine(dir, "none.jpg"), "", ""),
             addCurrent, add(dir, "", ""),
+            addCurrent, add(notes, c, ""),
             Sub(f)
                 Dim fav As DialogFavorites = CType(f, DialogFavorites)
                 Dim list As ListView = fav.ListView1
-                Assert.Equal({"Bee", Path.GetDirectoryName(dir)}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal({"Bee", Path.GetDirectoryName(dir), ""}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.Equal(1, list.Items(0).ImageIndex)
                 Assert.Equal(0, list.Items(1).ImageIndex)
                 Click(fav.mnuDetailView)
@@ -152,7 +155,7 @@ Public Class GvvbTests
                 Assert.Equal(View.LargeIcon, list.View)
                 list.Items(1).Selected = True
                 Click(fav.mnuRemove)
-                Assert.Equal(1, list.Items.Count)
+                Assert.Equal(2, list.Items.Count)
                 Click(fav.mnuClose)
             End Sub)
         Assert.Equal({"不正なパスが指定されました。"}, Messages)
@@ -160,12 +163,16 @@ Public Class GvvbTests
         form.Close()
         Assert.True(File.Exists(favorites))
 
+        ' The untitled favourite is read back after the restart; its image, since deleted, gives the placeholder.
+        File.Delete(c)
+
         Start(a)
         Run(Sub() Click(form.mnuFavorites),
             Sub(f)
                 Dim fav As DialogFavorites = CType(f, DialogFavorites)
-                Assert.Equal({"Bee|" & b & "|" & a}, fav.ListView1.Items.Cast(Of ListViewItem).Select(
+                Assert.Equal({"Bee|" & b & "|" & a, "|" & notes & "|" & c}, fav.ListView1.Items.Cast(Of ListViewItem).Select(
                     Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))))
+                Assert.Equal(0, fav.ListView1.Items(1).ImageIndex)
                 fav.ListView1.Items(0).Selected = True
                 Click(fav.mnuSelect)
             End Sub)
@@ -174,9 +181,11 @@ Public Class GvvbTests
 
     <Fact>
     Public Sub RegistersAnImageAndItsFolderIntoATitsDatabase()
-        ' Tits writes Tits.ini beside the programs (here the test host); the dialog opens the database it names.
+        ' Tits writes Tits.ini beside the programs (here the test host); the dialog opens the database it names
+        ' on its line, and keeps that path in the settings.
         If File.Exists(ini) Then iniBefore = File.ReadAllText(ini)
-        File.WriteAllText(ini, "DBPath=" & db)
+        File.WriteAllText(ini, "DBPath=" & db & vbCrLf & "Version=1.0.0.0" & vbCrLf)
+        Settings.TitsPath = ""
         iniWritten = True
         Settings.NotShowUseTits = True
         Settings("Access2007") = True
@@ -203,6 +212,7 @@ Public Class GvvbTests
         Dim today As String = Date.Today.ToString("yyyyMMdd")
         Assert.Equal({"1|A|" & a & "|" & a & "|G|新分類||0|0|" & today}, Rows("SELECT * FROM titles"))
         Assert.Equal({"写真", "新分類"}, Rows("SELECT * FROM categories"))
+        Assert.Equal(db, Settings.TitsPath)
 
         ' The template saved above fills the next dialog; the folder of the image is registered.
         Run(Sub() Click(form.mnuRegister),
@@ -219,6 +229,18 @@ Public Class GvvbTests
         Assert.Equal("2|A|" & dir & "|" & a & "|G|写真||1|0|" & today, Rows("SELECT * FROM titles").Last())
         Assert.Equal({"3"}, Rows("SELECT n FROM pknumber"))
         Assert.Equal(2, Rows("SELECT * FROM categories").Count)
+
+        ' A path that already names a folder is registered as it is.
+        Run(Sub() Click(form.mnuRegister),
+            Sub(f)
+                Dim d As DialogAddTits = CType(f, DialogAddTits)
+                d.btnTmpLoad.PerformClick()
+                d.cmbCategory.SelectedItem = "写真"
+                d.Path = dir
+                d.chkDirectory.Checked = True
+                d.OK_Button.PerformClick()
+            End Sub)
+        Assert.Equal("3|A|" & dir & "|" & a & "|G|写真||1|0|" & today, Rows("SELECT * FROM titles").Last())
     End Sub
 
     <Fact>
