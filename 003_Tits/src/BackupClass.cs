@@ -141,6 +141,7 @@ namespace Tits {
         /// </summary>
         private bool BackupTitles(string fileName, string criteria) {
             bool result = true;
+            OleDbDataReader reader = null;
             try {
                 using (StreamWriter writer = new StreamWriter(fileName, false, Encoding.GetEncoding("Shift_JIS"))) {
                     // criteria is placed as-is after WHERE; an empty or null value backs up every
@@ -150,7 +151,7 @@ namespace Tits {
                     } else {
                         command1.CommandText = "SELECT * FROM titles WHERE " + criteria;
                     }
-                    OleDbDataReader reader = command1.ExecuteReader();
+                    reader = command1.ExecuteReader();
                     while (reader.Read()) {
                         object[] values = new object[10];
                         // Columns 0, 7, 8 and 9 must be integers and 1 to 6 strings; a DBNull in
@@ -176,16 +177,20 @@ namespace Tits {
             } catch (OleDbException ex) {
                 result = false;
                 ErrorMessage = ex.Message;
+            } finally {
+                // A row that cannot be read leaves the reader open on the shared command otherwise.
+                if (reader != null) reader.Close();
             }
             return result;
         }
 
         private bool backupCategories(string fileName) {
             bool result = true;
+            OleDbDataReader reader = null;
             try {
                 using (StreamWriter writer = new StreamWriter(fileName, false, Encoding.GetEncoding("Shift_JIS"))) {
                     command1.CommandText = "SELECT * FROM categories";
-                    OleDbDataReader reader = command1.ExecuteReader();
+                    reader = command1.ExecuteReader();
                     while (reader.Read()) {
                         object[] values = new object[1];
                         values[0] = Quote(reader.GetString(0));
@@ -200,16 +205,19 @@ namespace Tits {
             } catch (OleDbException ex) {
                 result = false;
                 ErrorMessage = ex.Message;
+            } finally {
+                if (reader != null) reader.Close();
             }
             return result;
         }
 
         private bool backupTypes(string fileName) {
             bool result = true;
+            OleDbDataReader reader = null;
             try {
                 using (StreamWriter writer = new StreamWriter(fileName, false, Encoding.GetEncoding("Shift_JIS"))) {
                     command1.CommandText = "SELECT * FROM TYPES";
-                    OleDbDataReader reader = command1.ExecuteReader();
+                    reader = command1.ExecuteReader();
                     while (reader.Read()) {
                         object[] values = new object[2];
                         values[0] = reader.GetInt32(0);
@@ -223,16 +231,19 @@ namespace Tits {
             } catch (OleDbException ex) {
                 result = false;
                 ErrorMessage = ex.Message;
+            } finally {
+                if (reader != null) reader.Close();
             }
             return result;
         }
 
         private bool backupPrograms(string fileName) {
             bool result = true;
+            OleDbDataReader reader = null;
             try {
                 using (StreamWriter writer = new StreamWriter(fileName, false, Encoding.GetEncoding("Shift_JIS"))) {
                     command1.CommandText = "SELECT * FROM PROGRAMS";
-                    OleDbDataReader reader = command1.ExecuteReader();
+                    reader = command1.ExecuteReader();
                     while (reader.Read()) {
                         object[] values = new object[3];
                         values[0] = Quote(reader.GetString(0));
@@ -247,6 +258,8 @@ namespace Tits {
             } catch (OleDbException ex) {
                 result = false;
                 ErrorMessage = ex.Message;
+            } finally {
+                if (reader != null) reader.Close();
             }
             return result;
         }
@@ -259,11 +272,11 @@ namespace Tits {
         private bool RestoreTitles(string fileName, bool overwrite) {
             bool result = true;
             try {
-                if (overwrite) {
-                    command1.CommandText = "DELETE FROM titles";
-                    command1.ExecuteNonQuery();
-                }
                 using (StreamReader reader = new StreamReader(fileName, Encoding.GetEncoding("Shift_JIS"))) {
+                    if (overwrite) {
+                        command1.CommandText = "DELETE FROM titles";
+                        command1.ExecuteNonQuery();
+                    }
                     string line;
                     while ((line = reader.ReadLine()) != null) {
                         string[] fields = line.Split(new char[] { '\t' });
@@ -318,16 +331,16 @@ namespace Tits {
         }
 
         /// <summary>
-        /// Empties the table first, then inserts every line with parameters. A parse or insert
-        /// failure stops the run and leaves the table partly filled.
+        /// Empties the table once its file is open, then inserts every line with parameters. A
+        /// parse or insert failure stops the run and leaves the table partly filled.
         /// </summary>
         private bool restore(string fileName, string tableName) {
             bool result = true;
             try {
-                command1.CommandText = "DELETE FROM " + tableName;
-                command1.ExecuteNonQuery();
                 string line;
                 using (StreamReader reader = new StreamReader(fileName, Encoding.GetEncoding("Shift_JIS"))) {
+                    command1.CommandText = "DELETE FROM " + tableName;
+                    command1.ExecuteNonQuery();
                     while ((line = reader.ReadLine()) != null) {
                         object[] values = ParseInsertValues(line, tableName);
                         if (values == null) {

@@ -153,6 +153,13 @@ public class LaunchAndBackupTests : TitsFixture, IDisposable
         Transfer(true, "titles", bad);
         Assert.StartsWith("インポートに失敗しました。", Messages.Single());
         Assert.Contains("INSERT INTO titles", Messages[0]);
+
+        // A file that cannot be opened (the dialog turns away only a missing one) empties no table.
+        string none = Path.Combine(dir, "none.txt");
+        Assert.ThrowsAny<IOException>(() => new BackupClass().Restore("titles", none, true));
+        Assert.ThrowsAny<IOException>(() => new BackupClass().Restore("types", none, false));
+        Assert.Equal(2, Count("1=1"));
+        Assert.Equal(4, (int)Scalar("SELECT count(*) FROM types"));
     }
 
     [Fact]
