@@ -140,6 +140,7 @@ namespace Tits {
         private void linkLabel1_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
             DialogCategory d = new DialogCategory();
             d.ShowDialog();
+            d.Dispose();
             // Reloading resets the selection to the first category and discards the user's choice.
             this.LoadCategories();
         }
@@ -147,6 +148,7 @@ namespace Tits {
         private void linkLabel2_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
             DialogType d = new DialogType();
             d.ShowDialog();
+            d.Dispose();
             this.LoadTypes();
         }
 
@@ -175,10 +177,12 @@ namespace Tits {
         private void btnTempLoad_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
             this.txtTitle.Text = tmpData.caption;
             this.cmbAuthor.Text = tmpData.author;
-            // This throws if the category list has shrunk since the template was saved and the
-            // index is out of range. It also raises SelectedIndexChanged, which rebuilds the
+            // An index beyond a category list that has shrunk since the template was saved leaves
+            // the selection as it is. Selecting raises SelectedIndexChanged, which rebuilds the
             // author suggestions.
-            this.cmbCategory.SelectedIndex = tmpData.category;
+            if (tmpData.category < this.cmbCategory.Items.Count) {
+                this.cmbCategory.SelectedIndex = tmpData.category;
+            }
             this.txtInfo.Text = tmpData.info;
             // NumericUpDown throws if the saved tag lies outside the control's Minimum to Maximum
             // range.

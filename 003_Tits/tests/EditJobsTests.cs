@@ -79,6 +79,18 @@ public class EditJobsTests : TitsFixture
         });
         Assert.Equal(1, Count("caption='Example' AND path='http://example.org/' AND category='Web' AND author='Sites' AND info='memo' AND type=3"));
         Assert.Equal(2, List.Items.Count);
+
+        Document.titles.Execute("DELETE FROM categories WHERE category='Web'");   // the template's index is now past the list
+        Exception error = null;
+        string title = null;
+        Run(() => F<ToolStripMenuItem>("mnuInsertURL").PerformClick(), f =>
+        {
+            error = Record.Exception(() => Call(f, "btnTempLoad_LinkClicked", null, null));
+            title = Get<TextBox>(f, "txtTitle").Text;
+            f.DialogResult = DialogResult.Cancel;
+        });
+        Assert.Null(error);
+        Assert.Equal("Example", title);
     }
 
     [Fact]
