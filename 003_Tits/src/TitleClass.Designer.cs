@@ -271,7 +271,7 @@ namespace Tits
                     }
                 }
             }
-            catch (System.Data.OleDb.OleDbException ex)
+            catch (System.Exception ex)   // also a line of fewer than ten fields (Array.Copy)
             {
                 this.ErrorMessage = ex.Message;
             }
@@ -912,6 +912,10 @@ namespace Tits
             try
             {
                 System.Data.DataTable tab = Query("n BETWEEN " + pkFrom.ToString() + " AND " + pkTo.ToString());
+                if (tab == null)
+                {
+                    return -1;
+                }
 
                 foreach (System.Data.DataRow drow in tab.Rows)
                 {
