@@ -570,6 +570,7 @@ namespace TitsHttp
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
             StringBuilder qstr = new StringBuilder();           //クエリー
+            List<object> values = new List<object>();           //クエリーの?に順に渡す値
 
             string reqstr = input.GetQueryContent();            //GETで提出したとき
             Dictionary<string, string> paras = this.GetParameters(reqstr.Substring(reqstr.IndexOf('?') + 1));
@@ -692,7 +693,8 @@ namespace TitsHttp
                                 }
                                 qstr.Append("tstamp");
                                 qstr.Append(" between ");
-                                qstr.Append(val);
+                                qstr.Append("?");
+                                values.Add(val);
                                 flag = true;
                             }
                             break;
@@ -702,7 +704,8 @@ namespace TitsHttp
                             if (val != "")
                             {
                                 qstr.Append(" and ");
-                                qstr.Append(val);
+                                qstr.Append("?");
+                                values.Add(val);
                                 flag = true;
                             }
                             break;
@@ -712,7 +715,7 @@ namespace TitsHttp
             }//foreach
 
             query = qstr.ToString();
-            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー");
+            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー", values.ToArray());
             return outputStr;
 
         }//DoQuery(InputClass input)

@@ -96,7 +96,7 @@ namespace TitsHttp
 			return (value ?? "").Replace("'", "''");
 		}
 
-		public System.Data.DataTable Query(string criteria)
+		public System.Data.DataTable Query(string criteria, params object[] values)
 		{
 			DataTable dt = new DataTable();
 			dt.Columns.Add("主キー", System.Type.GetType("System.Int32"));
@@ -114,6 +114,7 @@ namespace TitsHttp
 			try
 			{
 				command.CommandText = "SELECT * FROM [titles] WHERE " + criteria;
+				foreach (object value in values) command.Parameters.AddWithValue("?", value);
 				reader = command.ExecuteReader();
 				while (reader.Read())
 				{
@@ -138,6 +139,7 @@ namespace TitsHttp
 			}
 			finally
 			{
+				command.Parameters.Clear();
 				if (reader != null)
 					reader.Close();
 			}

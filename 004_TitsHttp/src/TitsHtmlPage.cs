@@ -19,7 +19,7 @@ namespace TitsHttp
 			titsDb = db;
 		}       
 
-		public string QueryTitles(string criteria, string title)
+		public string QueryTitles(string criteria, string title, params object[] values)
 		{
 			base.Clear ();
 
@@ -42,7 +42,7 @@ namespace TitsHttp
 
 			try {
 
-                DataTable table = titsDb.Query(criteria);
+                DataTable table = titsDb.Query(criteria, values);
 
                 if (table.Rows.Count == 0)
                 {

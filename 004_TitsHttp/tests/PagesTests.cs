@@ -67,6 +67,7 @@ public class PagesTests : IClassFixture<Server>
         Assert.Equal("1,2", Keys(Query("info", "info")));
         Assert.Equal("4", Keys(Query("path", s.P("i"))));
         Assert.Equal("2,3,4", Keys(Query("date1", "20240201", "date2", "20240430")));
+        Assert.Contains("クエリー結果が空です。", Query("date1", "20240201'", "date2", "20240430"));
         Assert.Contains("クエリー結果が空です。", Query("caption", "zzz"));
     }
 
