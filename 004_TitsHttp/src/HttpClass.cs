@@ -876,9 +876,9 @@ namespace TitsHttp
             byte[] buff = Convert.FromBase64String(reqstr);
             string str = System.Text.Encoding.Default.GetString(buff);
 
-            string[] s1 = str.Split('&');
-            string[] s1_1 = s1[0].Split('=');
-            string[] s1_2 = s1[1].Split('=');
+            string[] s1 = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
+            string[] s1_1 = s1[0].Split(new char[] { '=' }, 2);
+            string[] s1_2 = s1[1].Split(new char[] { '=' }, 2);
             string category = "";
             if (s1_1[0].Trim() == "cat")
             {

@@ -192,8 +192,8 @@ namespace TitsHttp
             byte[] bytes = Convert.FromBase64String(b64);
             string decString = Encoding.Default.GetString(bytes);
 
-            string[] split = decString.Split('&');
-            string[] split2 = split[0].Split('=');
+            string[] split = System.Text.RegularExpressions.Regex.Split(decString, "&(?=pk=)");
+            string[] split2 = split[0].Split(new char[] { '=' }, 2);
             string[] split3 = split[1].Split('=');
 
             string path = split2[1];
@@ -269,6 +269,11 @@ namespace TitsHttp
 
             return content.ToString();
 
+        }
+        //要求から来た文字列をHTMLの本文として書く
+        private static string HtmlText(string text)
+        {
+            return text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;");
         }
         private static bool IsSameDirectory(string dir, string baseDir)
         {
@@ -463,7 +468,7 @@ namespace TitsHttp
             base.Clear();
             base.XHtmlStart("UTF-8");
             base.Begin();
-            base.Header(cat + "一覧", "UTF-8");
+            base.Header(HtmlText(cat + "一覧"), "UTF-8");
 
             CSS ss = new CSS();
             ss.Begin();
@@ -475,7 +480,7 @@ namespace TitsHttp
 
             Body();
 
-            addTag("h1", cat + "一覧");
+            addTag("h1", HtmlText(cat + "一覧"));
             add("<p>");
 
             add(new HRef("index.cmd", "もどる", false).ToString());
@@ -529,7 +534,7 @@ namespace TitsHttp
 
             base.XHtmlStart("UTF-8");
             base.Begin();
-            base.Header(cat + " / " + g + "一覧", "UTF-8");
+            base.Header(HtmlText(cat + " / " + g + "一覧"), "UTF-8");
 
             CSS ss = new CSS();
             ss.Begin();
@@ -541,7 +546,7 @@ namespace TitsHttp
 
             Body();
 
-            addTag("h1", cat + " / " + g + "一覧");
+            addTag("h1", HtmlText(cat + " / " + g + "一覧"));
             add("<p>");
 
 			byte[] ba = System.Text.Encoding.Default.GetBytes (cat);

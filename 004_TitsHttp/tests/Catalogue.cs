@@ -23,7 +23,7 @@ public class Catalogue : IDisposable
     public Catalogue()
     {
         foreach (string d in new[] { "imgs/thumb", "plain", "home/cgi-bin", "app" }) Directory.CreateDirectory(P(d));
-        foreach (string f in new[] { "a.jpg", "imgs/1.jpg", "imgs/2.jpg", "imgs/3.jpg", "imgs/thumb/1.jpg", "plain/x.jpg", "plain/y.jpg" })
+        foreach (string f in new[] { "a.jpg", "imgs/1.jpg", "imgs/2.jpg", "imgs/3.jpg", "imgs/thumb/1.jpg", "plain/x.jpg", "plain/y.jpg", "plain/x&y=z.jpg" })
         {
             using (Bitmap b = new Bitmap(8, 6)) b.Save(P(f), ImageFormat.Jpeg);
         }
@@ -47,6 +47,7 @@ public class Catalogue : IDisposable
             new object[] { 7, "その他", P("other.zip"), "佐藤", "文書", "", 0, 20240705 },
             new object[] { 8, "開けない", P("other.bin"), "佐藤", "文書", "", 0, 20240805 },
             new object[] { 9, "消えた", P("gone.jpg"), "佐藤", "雑", "", 0, 20241005 },
+            new object[] { 10, "鼠の絵", P("plain/y.jpg"), "トム&ジェリー", "写真", "", 0, 20241105 },
         };
         using (SqliteConnection c = new SqliteConnection("Data Source=" + Db))
         {

@@ -79,6 +79,11 @@ public class PagesTests : IClassFixture<Server>
         string list = Get(Regex.Match(groups, "href=\"([^\"]+)\">山田<").Groups[1].Value);
         Assert.Contains("<h1>写真 / 山田一覧</h1>", list);
         Assert.Equal("1,4,5", Keys(list));
+        // A group whose name holds '&', and a category in angle brackets, are shown as text.
+        list = Get(Regex.Match(groups, "href=\"([^\"]+)\">トム&ジェリー<").Groups[1].Value);
+        Assert.Contains("<h1>写真 / トム&amp;ジェリー一覧</h1>", list);
+        Assert.Equal("10", Keys(list));
+        Assert.Contains("<title>&lt;新&gt;一覧</title>", Get("groups.cmd?" + B64("<新>")));
     }
 
     [Fact]
@@ -134,6 +139,8 @@ public class PagesTests : IClassFixture<Server>
         Assert.Contains("<a href=\"object.cmd?" + B64("f=" + f[2] + "&pk=4") + "\">次の画像</a>", page);
         Assert.Contains("<img src=\"image.cmd?" + B64(f[1]) + "\" />", page);
         Assert.Equal("エラー", Title(Get("object.cmd?" + B64("f=" + s.P("a.jpg") + "&pk=4"))));
+        string amp = s.P("plain/x&y=z.jpg");
+        Assert.Contains("<img src=\"image.cmd?" + B64(amp) + "\" />", Get("object.cmd?" + B64("f=" + amp + "&pk=5")));
     }
 
     [Fact]
