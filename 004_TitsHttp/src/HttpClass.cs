@@ -399,7 +399,8 @@ namespace TitsHttp
         }//IsPortOccupied(int port)
 
 
-        // CGI モジュールを実行し、その結果を表示する
+        // CGI モジュールを実行し、その結果を表示する(Processを共有するので一度に一つ)
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         internal void DoCGI(InputClass input, HttpListenerResponse response)
         {
             try
@@ -410,10 +411,11 @@ namespace TitsHttp
                 this.cgi.StartInfo.UseShellExecute = false;
 
                 this.cgi.StartInfo.FileName = GetInterpreter(this.cgiCommand);
-                if (this.cgi.StartInfo.FileName == null)
+                if (this.cgi.StartInfo.FileName == "")      //nullを設定しても""が返る
                 {
-                    this.cgi.StartInfo.FileName = this.cgiCommand.Replace('?', ' ');
-                    this.cgi.StartInfo.Arguments = null;
+                    string[] names = this.cgiCommand.Split(new char[] { '?' }, 2);
+                    this.cgi.StartInfo.FileName = names[0];
+                    this.cgi.StartInfo.Arguments = names.Length > 1 ? names[1] : null;
                 }
                 else
                 {
@@ -422,7 +424,7 @@ namespace TitsHttp
 
                 this.cgi.StartInfo.RedirectStandardOutput = true;
                 this.cgi.StartInfo.RedirectStandardInput = true;
-                this.cgi.StartInfo.RedirectStandardError = true;
+                this.cgi.StartInfo.RedirectStandardError = false;    //読まないエラー出力をパイプにすると、満杯でCGIが止まる
                 this.cgi.StartInfo.CreateNoWindow = true;
 
                 //コマンド・ウィンドウはなしでスタート
@@ -433,6 +435,7 @@ namespace TitsHttp
 
             catch (Exception e)
             {
+                SendText(response, Properties.Resources.ErrorPage);
                 return;
             }
         }//DoCGI(InputClass input)

@@ -34,6 +34,7 @@ public class Catalogue : IDisposable
         Script("other.zip", "touch " + P("other.ran"));
         File.WriteAllText(P("other.bin"), "x");
         Script("home/cgi-bin/hello.cgi", "printf 'Content-Type: text/html\\r\\n\\r\\n<p>cgi %s</p>' \"$1\"");
+        Process.Start("ln", "-s /bin/echo " + P("home/cgi-bin/echo.cgi")).WaitForExit();   // no interpreter line
         File.WriteAllText(P("home/index.html"), "<p>own home</p>");
         File.Copy(Path.Combine(SuiteOut, "TITS2.mdb"), Db);
         object[][] rows =

@@ -150,6 +150,8 @@ public class PagesTests : IClassFixture<Server>
         {
             Assert.Equal("<p>own home</p>", h.Get(""));
             Assert.Contains("<p>cgi abc</p>", h.Get("cgi-bin/hello.cgi?abc"));
+            Assert.Equal("abc\n", h.Get("cgi-bin/echo.cgi?abc"));
+            Assert.Equal("エラー", Title(h.Get("cgi-bin/nosuch.cgi")));
         }
     }
 }
