@@ -65,7 +65,7 @@ namespace TitsHttp
                 return;
             }
         }
-        if (!int.TryParse(txtPort.Text, out port))
+        else if (!int.TryParse(txtPort.Text, out port))
         {
             if (MessageBox.Show("ポート番号が不正です。ポート番号8088を仮定します。", "確認", MessageBoxButtons.OKCancel,
                 MessageBoxIcon.Information) == DialogResult.Cancel)

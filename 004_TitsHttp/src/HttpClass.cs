@@ -394,6 +394,7 @@ namespace TitsHttp
             }
             catch (Exception ex)
             {
+                tcpClient.Close();
             }
             return flag;
         }//IsPortOccupied(int port)

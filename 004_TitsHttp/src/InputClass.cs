@@ -136,7 +136,8 @@ namespace TitsHttp
             {
                 //GETで提出したとき
                 //http://localhost:8088/list.cmd?cat=Old_Films
-                request = Request.RawUrl.Substring(Request.RawUrl.IndexOf("?") + 1);
+                if (Request.RawUrl.IndexOf("?") >= 0)
+                    request = Request.RawUrl.Substring(Request.RawUrl.IndexOf("?") + 1);
             }
 
             return request;

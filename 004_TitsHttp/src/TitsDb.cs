@@ -204,15 +204,17 @@ namespace TitsHttp
 					ret.Add(category);
 				}
 			}
-			catch (Exception)
+			catch (Exception exc)
 			{
+				this.ErrorMessage = exc.Message;
+				ret = null;
 			}
 			finally
 			{
 				if (reader != null)
 					reader.Close();
 			}
-			return ret.ToArray();
+			return ret == null ? null : ret.ToArray();
 		}
 
 		public string[] QueryGroups(string cat)
@@ -231,15 +233,17 @@ namespace TitsHttp
 					ret.Add(author);
 				}
 			}
-			catch (Exception)
+			catch (Exception exc)
 			{
+				this.ErrorMessage = exc.Message;
+				ret = null;
 			}
 			finally
 			{
 				if (reader != null)
 					reader.Close();
 			}
-			return ret.ToArray();
+			return ret == null ? null : ret.ToArray();
 		}
 
 		public System.Data.DataTable QueryObject(string cat, string group)

@@ -382,6 +382,7 @@ namespace TitsHttp
 				p.StartInfo.UseShellExecute = true;
 				
 				p.Start();					
+				p.Dispose();
 
 				addTag("p", path + "を開きました。");
 				

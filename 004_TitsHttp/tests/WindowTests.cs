@@ -96,7 +96,7 @@ public class WindowTests : IDisposable
         int port = ((IPEndPoint)busy.LocalEndpoint).Port;
         Run(() => Click(form, "btnPreference_Click"), Enter(port.ToString()), Answer(DialogResult.OK), Enter(""));
         busy.Stop();
-        Assert.Equal(new[] { "指定したポート番号は使用されています。", "ポートが空欄です。ポート番号8088を仮定します。", "ポート番号が不正です。ポート番号8088を仮定します。" }, Messages);
+        Assert.Equal(new[] { "指定したポート番号は使用されています。", "ポートが空欄です。ポート番号8088を仮定します。" }, Messages);
         Assert.Equal(8088, Settings.Default.Port);
         Assert.Equal("/srv/home", Settings.Default.HomeDirectory);
         Assert.True(Settings.Default.AutoStart && Settings.Default.UseIconTray);
