@@ -394,12 +394,14 @@ namespace TitsHttp
             }
             catch (Exception ex)
             {
+                tcpClient.Close();
             }
             return flag;
         }//IsPortOccupied(int port)
 
 
-        // CGI モジュールを実行し、その結果を表示する
+        // CGI モジュールを実行し、その結果を表示する(Processを共有するので一度に一つ)
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         internal void DoCGI(InputClass input, HttpListenerResponse response)
         {
             try
@@ -410,10 +412,11 @@ namespace TitsHttp
                 this.cgi.StartInfo.UseShellExecute = false;
 
                 this.cgi.StartInfo.FileName = GetInterpreter(this.cgiCommand);
-                if (this.cgi.StartInfo.FileName == null)
+                if (this.cgi.StartInfo.FileName == "")      //nullを設定しても""が返る
                 {
-                    this.cgi.StartInfo.FileName = this.cgiCommand.Replace('?', ' ');
-                    this.cgi.StartInfo.Arguments = null;
+                    string[] names = this.cgiCommand.Split(new char[] { '?' }, 2);
+                    this.cgi.StartInfo.FileName = names[0];
+                    this.cgi.StartInfo.Arguments = names.Length > 1 ? names[1] : null;
                 }
                 else
                 {
@@ -422,7 +425,7 @@ namespace TitsHttp
 
                 this.cgi.StartInfo.RedirectStandardOutput = true;
                 this.cgi.StartInfo.RedirectStandardInput = true;
-                this.cgi.StartInfo.RedirectStandardError = true;
+                this.cgi.StartInfo.RedirectStandardError = false;    //読まないエラー出力をパイプにすると、満杯でCGIが止まる
                 this.cgi.StartInfo.CreateNoWindow = true;
 
                 //コマンド・ウィンドウはなしでスタート
@@ -433,6 +436,7 @@ namespace TitsHttp
 
             catch (Exception e)
             {
+                SendText(response, Properties.Resources.ErrorPage);
                 return;
             }
         }//DoCGI(InputClass input)
@@ -570,6 +574,7 @@ namespace TitsHttp
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
             StringBuilder qstr = new StringBuilder();           //クエリー
+            List<object> values = new List<object>();           //クエリーの?に順に渡す値
 
             string reqstr = input.GetQueryContent();            //GETで提出したとき
             Dictionary<string, string> paras = this.GetParameters(reqstr.Substring(reqstr.IndexOf('?') + 1));
@@ -692,7 +697,8 @@ namespace TitsHttp
                                 }
                                 qstr.Append("tstamp");
                                 qstr.Append(" between ");
-                                qstr.Append(val);
+                                qstr.Append("?");
+                                values.Add(val);
                                 flag = true;
                             }
                             break;
@@ -702,7 +708,8 @@ namespace TitsHttp
                             if (val != "")
                             {
                                 qstr.Append(" and ");
-                                qstr.Append(val);
+                                qstr.Append("?");
+                                values.Add(val);
                                 flag = true;
                             }
                             break;
@@ -712,7 +719,7 @@ namespace TitsHttp
             }//foreach
 
             query = qstr.ToString();
-            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー");
+            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー", values.ToArray());
             return outputStr;
 
         }//DoQuery(InputClass input)
@@ -873,9 +880,9 @@ namespace TitsHttp
             byte[] buff = Convert.FromBase64String(reqstr);
             string str = System.Text.Encoding.Default.GetString(buff);
 
-            string[] s1 = str.Split('&');
-            string[] s1_1 = s1[0].Split('=');
-            string[] s1_2 = s1[1].Split('=');
+            string[] s1 = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
+            string[] s1_1 = s1[0].Split(new char[] { '=' }, 2);
+            string[] s1_2 = s1[1].Split(new char[] { '=' }, 2);
             string category = "";
             if (s1_1[0].Trim() == "cat")
             {

@@ -67,6 +67,7 @@ public class PagesTests : IClassFixture<Server>
         Assert.Equal("1,2", Keys(Query("info", "info")));
         Assert.Equal("4", Keys(Query("path", s.P("i"))));
         Assert.Equal("2,3,4", Keys(Query("date1", "20240201", "date2", "20240430")));
+        Assert.Contains("クエリー結果が空です。", Query("date1", "20240201'", "date2", "20240430"));
         Assert.Contains("クエリー結果が空です。", Query("caption", "zzz"));
     }
 
@@ -78,6 +79,11 @@ public class PagesTests : IClassFixture<Server>
         string list = Get(Regex.Match(groups, "href=\"([^\"]+)\">山田<").Groups[1].Value);
         Assert.Contains("<h1>写真 / 山田一覧</h1>", list);
         Assert.Equal("1,4,5", Keys(list));
+        // A group whose name holds '&', and a category in angle brackets, are shown as text.
+        list = Get(Regex.Match(groups, "href=\"([^\"]+)\">トム&ジェリー<").Groups[1].Value);
+        Assert.Contains("<h1>写真 / トム&amp;ジェリー一覧</h1>", list);
+        Assert.Equal("10", Keys(list));
+        Assert.Contains("<title>&lt;新&gt;一覧</title>", Get("groups.cmd?" + B64("<新>")));
     }
 
     [Fact]
@@ -133,6 +139,8 @@ public class PagesTests : IClassFixture<Server>
         Assert.Contains("<a href=\"object.cmd?" + B64("f=" + f[2] + "&pk=4") + "\">次の画像</a>", page);
         Assert.Contains("<img src=\"image.cmd?" + B64(f[1]) + "\" />", page);
         Assert.Equal("エラー", Title(Get("object.cmd?" + B64("f=" + s.P("a.jpg") + "&pk=4"))));
+        string amp = s.P("plain/x&y=z.jpg");
+        Assert.Contains("<img src=\"image.cmd?" + B64(amp) + "\" />", Get("object.cmd?" + B64("f=" + amp + "&pk=5")));
     }
 
     [Fact]
@@ -142,6 +150,8 @@ public class PagesTests : IClassFixture<Server>
         {
             Assert.Equal("<p>own home</p>", h.Get(""));
             Assert.Contains("<p>cgi abc</p>", h.Get("cgi-bin/hello.cgi?abc"));
+            Assert.Equal("abc\n", h.Get("cgi-bin/echo.cgi?abc"));
+            Assert.Equal("エラー", Title(h.Get("cgi-bin/nosuch.cgi")));
         }
     }
 }
