@@ -439,7 +439,7 @@ namespace Tits
                                         lv.ImageKey = "bmp";
                                     }
                                     else if(ext == ".mpg" || ext == ".mpeg" || ext == ".wmv" || ext == ".mp4" || 
-                                        ext == ".avi" || ext == ".mov" || ext == "mp2" || ext == ".rm" || ext == ".ram"
+                                        ext == ".avi" || ext == ".mov" || ext == ".mp2" || ext == ".rm" || ext == ".ram"
                                         || ext == ".ogm" || ext == ".mkv" || ext == ".divx" || ext == ".rmvb" || ext == ".flv" || ext == ".3gp")
                                     {
                                         lv.ImageKey = "mpeg";
@@ -765,12 +765,13 @@ namespace Tits
                 {
                     quickItems.Clear();
                     System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(typeof(QuickLaunchItem[]));
-                    // The reader is not closed if Deserialize throws. The outer empty catch also
+                    // The reader is closed even if Deserialize throws. The outer empty catch also
                     // means that a bad file or a bad icon path stops every later button from being
                     // added.
-                    System.IO.StreamReader reader = File.OpenText(Application.UserAppDataPath + @"\" + Tits.Properties.Resources.QuickLaunch);
-                    quickItems.AddRange((QuickLaunchItem[])serializer.Deserialize(reader));
-                    reader.Close();
+                    using (System.IO.StreamReader reader = File.OpenText(Application.UserAppDataPath + @"\" + Tits.Properties.Resources.QuickLaunch))
+                    {
+                        quickItems.AddRange((QuickLaunchItem[])serializer.Deserialize(reader));
+                    }
                 }
 
                 foreach (QuickLaunchItem item in quickItems)

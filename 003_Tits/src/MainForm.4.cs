@@ -136,6 +136,7 @@ namespace Tits
 						process1.StartInfo.FileName = path;
 						process1.StartInfo.Arguments = "";
 						process1.StartInfo.Verb = "";
+						process1.StartInfo.WorkingDirectory = System.IO.Path.GetDirectoryName(path);
 						process1.Start();
 					}
 					else
