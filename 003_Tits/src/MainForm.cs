@@ -128,13 +128,13 @@ namespace Tits
 							Document.settings.AutoConnect = false;
 							Document.settings.Save();
 							mnuFileOpen.Enabled = true;
-							return;
+							goto autoConnectEnd;
 						}
 						Document.titles = new TitleClass(Document.settings.DBPath, false);
 						if (!Document.titles.Open())
 						{
 							MessageBox.Show("データベースに接続できません。", "エラー");
-							return;
+							goto autoConnectEnd;
 						}
 						mnuFileOpen1.Enabled = false;
 						// ShowTreeView returns false when there is no content, and the list is
@@ -172,6 +172,8 @@ namespace Tits
 					statusLabel2.Image = Resources.OPEN;
 					statusLabel2.Text = "ここをクリックしてデータベースに接続してください。";
 				}
+				// A failed auto-connect comes here too: the window is readied all the same.
+				autoConnectEnd:
 				CreateTitsIni();
 
 				Document.history = new HistoryClass();

@@ -47,6 +47,24 @@ public class TitsTests : TitsFixture
     }
 
     [Fact]
+    public void AnAutoConnectThatCannotOpenTheDatabaseStillReadiesTheWindow()
+    {
+        // SQLite opens no path over 512 bytes: a database in deep folders that the connection cannot open.
+        string deep = Path.Combine(dir, new string('d', 200), new string('e', 200), new string('f', 150));
+        Directory.CreateDirectory(deep);
+        Document.settings.DBPath = Path.Combine(deep, "TITS2.mdb");
+        File.Copy("TITS2.mdb", Document.settings.DBPath);
+        Document.settings.AutoConnect = true;
+        File.Delete(ini);
+        Start();
+        Assert.Equal("データベースに接続できません。", Assert.Single(Messages));
+        Assert.True(File.Exists(ini));
+        Run(() => F<ToolStripMenuItem>("mnuToolCopy").PerformClick());
+        Assert.True(F<Form>("frmCopyUty").Visible);
+        F<Form>("frmCopyUty").Dispose();
+    }
+
+    [Fact]
     public void TreeShowsCategoriesAndGroupsAndTheListAGroupsItemsInDetailsAndIcons()
     {
         StartWith(new object[] { 5, "Song", "/m/a.mp3", "Band", "Music" }, new object[] { 6, "Song2", "/m/b.mp3", "Band", "Music" },
