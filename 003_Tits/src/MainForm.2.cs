@@ -54,20 +54,26 @@ namespace Tits
                 WaitCursor = true;
                 // Level 0 nodes are categories and level 1 nodes are groups; a group rename also
                 // passes the parent category, so the same group name under another category is
-                // left alone.
+                // left alone. The node of the empty category keeps that value in its Tag.
                 if (treeView1.SelectedNode.Level == 0)
                 {
-                    result = Document.titles.UpdateCategory(treeView1.SelectedNode.Text, e.Label);
+                    result = Document.titles.UpdateCategory(treeView1.SelectedNode.Tag as string ?? treeView1.SelectedNode.Text, e.Label);
                 }
                 else if (treeView1.SelectedNode.Level == 1)
                 {
-                    result = Document.titles.UpdateAuthor(treeView1.SelectedNode.Text, e.Label, treeView1.SelectedNode.Parent.Text);
+                    result = Document.titles.UpdateAuthor(treeView1.SelectedNode.Text, e.Label, treeView1.SelectedNode.Parent.Tag as string ?? treeView1.SelectedNode.Parent.Text);
                 }
-                // Any nonzero result from the update calls is treated as failure; the label edit
-                // itself is kept in that case and is only cancelled when an exception is thrown.
+                // Any nonzero result from the update calls is treated as failure, and the label
+                // edit is cancelled, so the tree keeps the name that the database has.
                 if (result != 0)
                 {
+                    e.CancelEdit = true;
                     System.Windows.Forms.MessageBox.Show("変更中にエラーが見つかりました。", "エラー");
+                }
+                else
+                {
+                    // The renamed node's text is now its stored name.
+                    treeView1.SelectedNode.Tag = null;
                 }
             }
             catch (Exception ex)
@@ -289,9 +295,10 @@ namespace Tits
                 {
                     if (category == "")
                     {
-                        // An empty category is shown as "不明", so renaming or selecting it by its
-                        // text will not match the empty value stored in the database.
+                        // An empty category is shown as "不明" and keeps its stored value in the
+                        // Tag, which ShowListViewAuthor, SelectTreeNode and renaming read.
                         tn = this.treeView1.Nodes.Add("不明");
+                        tn.Tag = "";
                     }
                     else
                     {
@@ -374,7 +381,7 @@ namespace Tits
         }
         private void ShowListViewAuthor()
         {
-            string cat = this.treeView1.SelectedNode.Parent.Text;
+            string cat = this.treeView1.SelectedNode.Parent.Tag as string ?? this.treeView1.SelectedNode.Parent.Text;
             string authorname = this.treeView1.SelectedNode.Text;
             if (authorname == "(null)") authorname = "";
             DataTable dt = Document.titles.GetContents(cat, authorname);
@@ -576,7 +583,8 @@ namespace Tits
             this.btnBackTreeNode.Enabled = (beforeNode != null);
             foreach (TreeNode node in treeView1.Nodes)
             {
-                if (node.Text == cat)
+                // The node of the empty category is found by its text or by its Tag.
+                if (node.Text == cat || node.Tag as string == cat)
                 {
                     catNode = node;
                     break;

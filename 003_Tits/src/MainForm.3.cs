@@ -325,6 +325,10 @@ namespace Tits
 							process1.StartInfo.FileName = path;
 							process1.StartInfo.Arguments = "";
 						}
+						else
+						{
+							return;
+						}
 					}
 					else
 					{

@@ -108,15 +108,16 @@ namespace Tits
 			try
 			{
 				FormInfomation dialog = infoWindow;
-				// The handler is reassigned on every open, so a save from the info window always
-				// updates the record that is current at that moment.
+				// The handler is reassigned on every open, so a save from the info window updates
+				// the record it was opened for, whatever is selected by then.
+				int n = CurrentRecord.n;
 				dialog.OnUpdateInfo = delegate(string newinfo)
 				{
 					// A return value of zero counts as success; any other value is reported as a
 					// failure.
-					if (Document.titles.UpdateInfo(CurrentRecord.n, newinfo) == 0)
+					if (Document.titles.UpdateInfo(n, newinfo) == 0)
 					{
-						MessageBox.Show("レコード'" + CurrentRecord.n.ToString() + "'の情報を更新しました。(注意)表示は自動的に更新されません。",
+						MessageBox.Show("レコード'" + n.ToString() + "'の情報を更新しました。(注意)表示は自動的に更新されません。",
 							"結果");
 					}
 					else
@@ -485,7 +486,10 @@ namespace Tits
 		/// </summary>
 		private void mnuSyncNode_Click(object sender, EventArgs e)
 		{
+			if (dataGridView1.SelectedCells.Count == 0) return;
 			int idx = dataGridView1.SelectedCells[0].RowIndex;
+			// The new-row placeholder holds no item to find.
+			if (dataGridView1.Rows[idx].IsNewRow) return;
 			// Column 5 holds the category id and column 4 the author, and both are used to find
 			// the tree node before switching to the list tab.
 			string catid = dataGridView1.Rows[idx].Cells[5].Value.ToString();

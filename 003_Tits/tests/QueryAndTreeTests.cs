@@ -99,6 +99,12 @@ public class QueryAndTreeTests : TitsFixture
         Assert.Same(Node("Pictures", "Docs"), Tree.SelectedNode);
         Assert.Equal(0, F<TabControl>("tabControl1").SelectedIndex);
         Assert.Equal("Other", List.Items[0].SubItems[1].Text);
+
+        Grid.ClearSelection();
+        Grid.Rows[Grid.Rows.Count - 1].Selected = true;   // the new-row placeholder under the last row holds no item
+        Run(() => F<ToolStripMenuItem>("mnuSyncNode").PerformClick());
+        Assert.Empty(Messages);
+        Assert.Same(Node("Pictures", "Docs"), Tree.SelectedNode);
     }
 
     [Fact]
@@ -240,9 +246,27 @@ public class QueryAndTreeTests : TitsFixture
         Assert.Equal(1, Count("category='Notes' AND author='Docs'"));
 
         NodeLabelEditEventArgs empty = new NodeLabelEditEventArgs(Tree.SelectedNode, "");
+        Tree.SelectedNode.BeginEdit();   // a refused name cancels the edit under way
         Run(() => Call(form, "treeView1_AfterLabelEdit", Tree, empty));
         Assert.Equal("変更中にエラーが見つかりました。", Messages.Single());
         Assert.Equal(1, Count("author='Papers'"));
+    }
+
+    [Fact]
+    public void TheUncategorisedNodeListsItsItemsAndIsRenamedWithItsGroup()
+    {
+        StartWith(new object[] { 1, "Loose", "/x/loose", "Misc", "C" });
+        Document.titles.Execute("UPDATE titles SET category=''");   // as an import may leave it
+        F<ToolStripButton>("btnRefresh").PerformClick();
+        Tree.SelectedNode = Node("不明", "Misc");
+        Assert.Equal("Loose", List.Items[0].SubItems[1].Text);
+        Run(() => List.Items[0].Selected = true);
+        Assert.Empty(Messages);
+
+        Call(form, "treeView1_AfterLabelEdit", Tree, new NodeLabelEditEventArgs(Tree.SelectedNode, "Odds"));
+        Tree.SelectedNode = Node("不明");
+        Call(form, "treeView1_AfterLabelEdit", Tree, new NodeLabelEditEventArgs(Tree.SelectedNode, "Other"));
+        Assert.Equal(1, Count("category='Other' AND author='Odds'"));
     }
 
     [Fact]

@@ -94,6 +94,25 @@ public class ToolJobsTests : TitsFixture, IDisposable
     }
 
     [Fact]
+    public void AVolumeDeclinedFromTheHistoryStartsNothing()
+    {
+        string exe = Exe("tool");
+        StartWith(new object[] { 1, "Tool", exe, "G", "C" }, new object[] { 2, "Disc", "/media/disc", "G", "C" });
+        Scalar("UPDATE titles SET type=2 WHERE n=2");
+        SelectRow(0);
+        Run(() => Menu("mnuListViewOpen").PerformClick());
+        int started = F<Process>("process1").Id;
+        SelectRow(1);   // the volume check reads the selected record
+        Run(() => Menu("mnuViewHistory").PerformClick(), f =>
+        {
+            Get<ListView>(f, "listView1").Items[0].Selected = true;
+            OK(f);
+        }, Answer(DialogResult.No));
+        Assert.Contains("このボリュームを開きますか?", Messages.Single());
+        Assert.Equal(started, F<Process>("process1").Id);   // the tool is not started again
+    }
+
+    [Fact]
     public void QuickLaunchProgramsGetToolbarButtonsThatStartThemAndAreReadBackAtTheNextStart()
     {
         string exe = Exe("quick");
@@ -208,7 +227,7 @@ public class ToolJobsTests : TitsFixture, IDisposable
     [Fact]
     public void InformationWindowShowsEditsAndSavesAnItemsInfo()
     {
-        StartWith(new object[] { 1, "Item", "/x/item", "G", "C" });
+        StartWith(new object[] { 1, "Item", "/x/item", "G", "C" }, new object[] { 2, "Next", "/x/next", "G", "C" });
         Document.titles.UpdateInfo(1, "old note");
         SelectRow(0);
         Menu("mnuInformation").PerformClick();
@@ -219,9 +238,11 @@ public class ToolJobsTests : TitsFixture, IDisposable
             Assert.Equal("old note", window.Content);
             Assert.Equal("Itemの情報", window.Title);
             window.Content = "new note";
+            SelectRow(1);   // the window stays open while another item is picked
             Run(() => Button(window, "保存").PerformClick());
-            Assert.Contains("情報を更新しました", Messages[0]);
+            Assert.Contains("レコード'1'の情報を更新しました", Messages[0]);
             Assert.Equal(1, Count("n=1 AND info='new note'"));
+            Assert.Equal(1, Count("n=2 AND info=''"));
         }
         finally
         {
