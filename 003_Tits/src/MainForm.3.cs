@@ -487,7 +487,7 @@ namespace Tits
             if (dlg.ShowDialog() == DialogResult.OK)
             {
                 this.WaitCursor = true;
-                if (Document.titles.InsertCSV(dlg.CSVText) == 0)
+                if (Document.titles.InsertCSV(dlg.CSVText) < dlg.CSVText.Length)
                 {
                     MessageBox.Show("登録に失敗しました。表示/表示更新を実行して表示を最新にしてください。", "結果");
                 }
@@ -495,8 +495,8 @@ namespace Tits
                 {
                     MessageBox.Show("登録が完了しました。表示/表示更新を実行して表示を最新にしてください。", "結果");
                 }
-                // The wait cursor is not reset in a finally block, so an exception from InsertCSV
-                // leaves it on. InsertCSV returning 0 means the registration failed.
+                // InsertCSV stops at the first line that fails and returns how many lines it
+                // registered, so fewer than were given means the registration failed.
                 this.WaitCursor = false;
             }
 		}

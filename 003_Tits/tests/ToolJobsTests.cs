@@ -159,9 +159,9 @@ public class ToolJobsTests : TitsFixture, IDisposable
         Assert.Equal(1, Count("n=10 AND caption='A' AND path='/p/a' AND author='G' AND category='C' AND info='note' AND type=0"));
         Assert.Equal(1, Count("n=11 AND caption='B' AND type=1 AND tstamp=20240102"));
 
-        Run(() => Menu("mnuToolRegister").PerformClick(), f => { Get<TextBox>(f, "txtCSV").Text = line; OK(f); });
-        Assert.Contains("登録に失敗しました", Messages[0]);   // the key is taken
-        Assert.Equal(2, Count("1=1"));
+        Run(() => Menu("mnuToolRegister").PerformClick(), f => { Get<TextBox>(f, "txtCSV").Text = "12,D,/p/d,,G,C,,0,0,20240103\r\n" + line; OK(f); });
+        Assert.Contains("登録に失敗しました", Messages[0]);   // the second line's key is taken
+        Assert.Equal(3, Count("1=1"));
     }
 
     [Fact]
