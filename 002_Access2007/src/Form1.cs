@@ -151,14 +151,14 @@ namespace Access2007
                 // Saved before reconnecting, so the choice is kept even if reconnection fails.
                 Properties.Settings.Default.Provider = dlg.Provider;
                 Properties.Settings.Default.Save();
-                // Only an open connection is rebuilt with the new provider, and it is closed
-                // before Provider changes.
+                access.Provider = dlg.Provider;
+                // Only an open connection is rebuilt with the new provider; a closed one uses it
+                // at its next open.
                 if (access.State == ConnectionState.Open)
                 {
                     access.Close();
                     try
                     {
-                        access.Provider = dlg.Provider;
                         access.Connect();
                         statusLabel1.Text = "再接続しました。";
                         txtCommand.Enabled = true;
@@ -166,6 +166,8 @@ namespace Access2007
                     catch (Exception ex)
                     {
                         MessageBox.Show("例外を検出。" + ex.Message, "エラー", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        sLabel1.Text = "接続されていません。";
+                        mnuOpenAccess.Enabled = true;
                     }
                 }
             }

@@ -15,14 +15,18 @@ namespace Access2007
         public SetCommandDelegate setCommand;
 
         /// <summary>
-        /// Cancelling the close and hiding keeps this instance alive, so Form1 can show it again;
-        /// the text is saved to the per-user file on every close.
+        /// Cancelling a user's close and hiding keeps this instance alive, so Form1 can show it
+        /// again; an exit or shutdown lets it close. The text is saved to the per-user file on
+        /// every close.
         /// </summary>
         private void HistoryForm_FormClosing(object sender, FormClosingEventArgs e)
         {
             File.WriteAllText(FileName, textBox1.Text, Encoding.GetEncoding("Shift_JIS"));
-            e.Cancel = true;
-            this.Visible = false;
+            if (e.CloseReason == CloseReason.UserClosing)
+            {
+                e.Cancel = true;
+                this.Visible = false;
+            }
         }
 
         private void HistoryForm_Load(object sender, EventArgs e)

@@ -109,6 +109,13 @@ public class Access2007Tests : IDisposable
         Run(() => Click(form, "mnuProvider_Click"), f => { ((DialogProvider)f).Provider = "Other.OLEDB.1.0"; f.DialogResult = DialogResult.OK; });
         Assert.StartsWith("例外を検出。", Messages[0]);
         Assert.Equal(ConnectionState.Closed, State);
+        Assert.Equal("接続されていません。", Status);
+        Assert.True(Get<ToolStripMenuItem>(form, "mnuOpenAccess").Enabled);
+
+        // chosen while closed, the provider serves the next open
+        Run(() => Click(form, "mnuProvider_Click"), f => { ((DialogProvider)f).Provider = "Microsoft.ACE.OLEDB.12.0"; f.DialogResult = DialogResult.OK; });
+        Run(() => Click(form, "mnuOpenAccess_Click"), ChooseFile(db));
+        Assert.Equal(ConnectionState.Open, State);
     }
 
     [Fact]
