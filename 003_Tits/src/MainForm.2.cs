@@ -243,9 +243,9 @@ namespace Tits
             {
                 return fi.Name;
             }
-            // IndexOf finds the first occurrence of the extension text, so a name such as
-            // "a.txt.txt" is cut at the first ".txt" and gives "a", not "a.txt".
-            int index = fi.Name.IndexOf(fi.Extension);
+            // LastIndexOf finds the extension at the end, so a name such as "a.txt.txt" gives
+            // "a.txt".
+            int index = fi.Name.LastIndexOf(fi.Extension);
             string filename = fi.Name.Substring(0, index);
             return filename;
         }
@@ -479,8 +479,8 @@ namespace Tits
                     img = null;
                     if (pic != "" && File.Exists(pic))
                     {
-                        // Image.FromFile keeps the file locked until the image is disposed.
-                        img = System.Drawing.Image.FromFile(pic);
+                        // Read from a copy in memory, so the picture file is not kept locked.
+                        img = System.Drawing.Image.FromStream(new MemoryStream(File.ReadAllBytes(pic)));
                     }
                     lv.Text = dr[1].ToString();
                     lv.SubItems.Add(dr[1].ToString());
@@ -766,8 +766,7 @@ namespace Tits
                     quickItems.Clear();
                     System.Xml.Serialization.XmlSerializer serializer = new System.Xml.Serialization.XmlSerializer(typeof(QuickLaunchItem[]));
                     // The reader is not closed if Deserialize throws. The outer empty catch also
-                    // means that a bad file or a bad icon path stops every later button from being
-                    // added.
+                    // means that a bad file adds no button.
                     System.IO.StreamReader reader = File.OpenText(Application.UserAppDataPath + @"\" + Tits.Properties.Resources.QuickLaunch);
                     quickItems.AddRange((QuickLaunchItem[])serializer.Deserialize(reader));
                     reader.Close();
@@ -777,7 +776,15 @@ namespace Tits
                 {
                     ToolStripButton tsb = new ToolStripButton();
                     Icon ic;
-                    ic = Icon.ExtractAssociatedIcon(item.Path);
+                    try
+                    {
+                        ic = Icon.ExtractAssociatedIcon(item.Path);
+                    }
+                    catch (Exception)
+                    {
+                        // A program that is gone gets no button; the later ones still do.
+                        continue;
+                    }
                     tsb.Image = ic.ToBitmap();
                     tsb.ToolTipText = item.Name;
                     // The button name stores the program path that the click handler runs.
@@ -839,10 +846,10 @@ namespace Tits
                 }
                 try
                 {
-                    // The current connection is replaced before the new one is known to open, so a
-                    // failed open leaves Document.titles pointing at the failed database.
-                    Document.titles = new TitleClass(dlg.DbPath, false);
-                    if (!Document.titles.Open())
+                    // The current connection is replaced only once the new one opens, so a failed
+                    // open leaves the working one in place.
+                    TitleClass titles = new TitleClass(dlg.DbPath, false);
+                    if (!titles.Open())
                     {
                         MessageBox.Show(
                                     "データベースに接続できません。",
@@ -850,6 +857,7 @@ namespace Tits
                         // This return still runs the finally block, so the wait cursor is reset.
                         return;
                     }
+                    Document.titles = titles;
                     if (Document.titles.CommandObject != null)
                     {
                         if (Document.settings.DBPath != dlg.DbPath)
@@ -1006,9 +1014,8 @@ namespace Tits
                 {
                     if (saveFileDialog1.ShowDialog() == DialogResult.OK)
                     {
-                        // Copy does not overwrite an existing file, so choosing a file that
-                        // already exists throws and the error is reported below.
-                        File.Copy(path, saveFileDialog1.FileName);
+                        // The dialog asks before an existing file is chosen, so Copy overwrites it.
+                        File.Copy(path, saveFileDialog1.FileName, true);
                         MessageBox.Show("プレイリストを" + saveFileDialog1.FileName + "に保存しました。", "結果");
                     }
                 }

@@ -256,7 +256,11 @@ namespace Tits
 			Dictionary<string,string > map = new Dictionary<string, string>();
 			// Properties are shown only when the list view has focus and a group node at tree
 			// level 1 is selected. All other focus and level combinations return without doing
-			// anything.
+			// anything, as does having no tree node selected.
+			if( this.treeView1.SelectedNode == null )
+			{
+				return;
+			}
 			if( this.treeView1.Focused && this.treeView1.SelectedNode.Level == 0 )
 			{
 				return;
@@ -465,7 +469,7 @@ namespace Tits
                     {
                         MessageBox.Show("コマンドの実行でエラーがありました。", "結果");
                     }
-                    this.tabControl1.TabPages[0].Select();
+                    this.tabControl1.SelectedIndex = 0;
                     this.mnuViewUpdate_Click(sender, e);
                 }
                 catch (Exception ex)

@@ -141,6 +141,7 @@ namespace Tits
 					else
 					{
 						infoWindow.Content = path;
+						infoWindow.Title = CurrentRecord.caption + "の情報";
 						infoWindow.Visible = true;
 					}
 				}
@@ -465,14 +466,16 @@ namespace Tits
 					{
 						sb.Append(cell.Value.ToString());
 					}
-					// The index compares against the whole selection, so every cell but the last
-					// gets a tab, and every cell, the last included, gets a line break; three
-					// cells give "a\t\r\nb\t\r\nc\r\n".
-					if (idx < dataGridView1.SelectedCells.Count - 1)
+					// A tab follows each cell whose next selected cell is in the same row, and a
+					// line break ends each row; two rows of two cells give "a\tb\r\nc\td\r\n".
+					if (idx < dataGridView1.SelectedCells.Count - 1 && dataGridView1.SelectedCells[idx + 1].RowIndex == cell.RowIndex)
 					{
 						sb.Append("\t");
 					}
-					sb.Append("\r\n");
+					else
+					{
+						sb.Append("\r\n");
+					}
 					idx++;
 				}
 				Clipboard.SetText(sb.ToString());

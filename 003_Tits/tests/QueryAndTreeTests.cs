@@ -108,8 +108,8 @@ public class QueryAndTreeTests : TitsFixture
         Query("n=2");
         SelectRow(0);
         F<ToolStripMenuItem>("mnuDataGridCopy").PerformClick();
-        string[] cells = Clipboard.GetText().Split(new[] { "\t\r\n", "\r\n" }, StringSplitOptions.None);
-        Assert.Equal(11, cells.Length);   // ten cells, and the last line break
+        string[] cells = Clipboard.GetText().TrimEnd('\r', '\n').Split('\t');
+        Assert.Equal(10, cells.Length);   // one row: ten cells on one line
         Assert.Contains("写真", cells);
         Assert.Contains(Path.Combine(dir, "pics"), cells);
 
