@@ -296,7 +296,7 @@ namespace Tits
                     if (category == "")
                     {
                         // An empty category is shown as "不明" and keeps its stored value in the
-                        // Tag, which ShowListViewAuthor, SelectTreeNode and renaming read.
+                        // Tag, which the jobs that pass a node's category to the database read.
                         tn = this.treeView1.Nodes.Add("不明");
                         tn.Tag = "";
                     }
@@ -556,7 +556,7 @@ namespace Tits
             TreeNode catNode = null;
             foreach (TreeNode node in treeView1.Nodes)
             {
-                if (node.Text == rec.category)
+                if (node.Text == rec.category || node.Tag as string == rec.category)
                 {
                     catNode = node;
                     break;

@@ -255,13 +255,17 @@ public class QueryAndTreeTests : TitsFixture
     [Fact]
     public void TheUncategorisedNodeListsItsItemsAndIsRenamedWithItsGroup()
     {
-        StartWith(new object[] { 1, "Loose", "/x/loose", "Misc", "C" });
+        StartWith(new object[] { 1, "Loose", "/x/loose", "Misc", "C" }, new object[] { 2, "Spare", "/x/spare", "Spare", "C" });
         Document.titles.Execute("UPDATE titles SET category=''");   // as an import may leave it
         F<ToolStripButton>("btnRefresh").PerformClick();
         Tree.SelectedNode = Node("不明", "Misc");
         Assert.Equal("Loose", List.Items[0].SubItems[1].Text);
         Run(() => List.Items[0].Selected = true);
         Assert.Empty(Messages);
+        Tree.SelectedNode = Node("不明", "Spare");
+        Run(() => F<ToolStripMenuItem>("mnuTreeView_Move").PerformClick(), f => { Get<ComboBox>(f, "cmbCategory").Text = "Text"; OK1(f); });
+        Assert.Equal(1, Count("category='Text' AND author='Spare'"));
+        Tree.SelectedNode = Node("不明", "Misc");
 
         Call(form, "treeView1_AfterLabelEdit", Tree, new NodeLabelEditEventArgs(Tree.SelectedNode, "Odds"));
         Tree.SelectedNode = Node("不明");
