@@ -270,7 +270,7 @@ namespace TitsHttp
             return content.ToString();
 
         }
-        //要求から来た文字列をHTMLの本文として書く
+        //要求やファイルから来た文字列をHTMLの本文として書く
         private static string HtmlText(string text)
         {
             return text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;");
@@ -322,7 +322,7 @@ namespace TitsHttp
 				using (StreamReader reader = new StreamReader(path, System.Text.Encoding.GetEncoding("Shift_JIS"))) {
 				
 					string str = reader.ReadToEnd();
-					str = str.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;");
+					str = HtmlText(str);
 					
 					add(str);	
 					reader.Close();
