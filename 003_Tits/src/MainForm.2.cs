@@ -57,11 +57,11 @@ namespace Tits
                 // left alone. The node of the empty category keeps that value in its Tag.
                 if (treeView1.SelectedNode.Level == 0)
                 {
-                    result = Document.titles.UpdateCategory(treeView1.SelectedNode.Tag as string ?? treeView1.SelectedNode.Text, e.Label);
+                    result = Document.titles.UpdateCategory(StoredCategory(treeView1.SelectedNode), e.Label);
                 }
                 else if (treeView1.SelectedNode.Level == 1)
                 {
-                    result = Document.titles.UpdateAuthor(treeView1.SelectedNode.Text, e.Label, treeView1.SelectedNode.Parent.Tag as string ?? treeView1.SelectedNode.Parent.Text);
+                    result = Document.titles.UpdateAuthor(treeView1.SelectedNode.Text, e.Label, StoredCategory(treeView1.SelectedNode.Parent));
                 }
                 // Any nonzero result from the update calls is treated as failure, and the label
                 // edit is cancelled, so the tree keeps the name that the database has.
@@ -379,9 +379,15 @@ namespace Tits
                 listView1.Items.Add(lv);
             }
         }
+        // The category that a category node stands for in the database: the 不明 node keeps the
+        // stored empty value in its Tag, every other node its text.
+        private static string StoredCategory(TreeNode node)
+        {
+            return node.Tag as string ?? node.Text;
+        }
         private void ShowListViewAuthor()
         {
-            string cat = this.treeView1.SelectedNode.Parent.Tag as string ?? this.treeView1.SelectedNode.Parent.Text;
+            string cat = StoredCategory(this.treeView1.SelectedNode.Parent);
             string authorname = this.treeView1.SelectedNode.Text;
             if (authorname == "(null)") authorname = "";
             DataTable dt = Document.titles.GetContents(cat, authorname);

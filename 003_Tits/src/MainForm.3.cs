@@ -822,7 +822,7 @@ namespace Tits
 
                     // MoveNodes returns 0 on success. This needs the selected node to have a
                     // parent, so it is only valid for group nodes.
-                    int returnValue = Document.titles.MoveNodes(treeView1.SelectedNode.Parent.Tag as string ?? treeView1.SelectedNode.Parent.Text, treeView1.SelectedNode.Text, dlg.NodeName);
+                    int returnValue = Document.titles.MoveNodes(StoredCategory(treeView1.SelectedNode.Parent), treeView1.SelectedNode.Text, dlg.NodeName);
 
                     if (returnValue != 0)
                     {
@@ -925,12 +925,12 @@ namespace Tits
                     int selectMode = this.treeView1.SelectedNode.Level;
                     if (selectMode == 0)
                     {
-                        category = this.treeView1.SelectedNode.Tag as string ?? this.treeView1.SelectedNode.Text;
+                        category = StoredCategory(this.treeView1.SelectedNode);
                         author = null;
                     }
                     else
                     {
-                        category = this.treeView1.SelectedNode.Parent.Tag as string ?? this.treeView1.SelectedNode.Parent.Text;
+                        category = StoredCategory(this.treeView1.SelectedNode.Parent);
                         author = this.treeView1.SelectedNode.Text;
                     }
                     // A null group deletes the whole category; a non-null group deletes only that

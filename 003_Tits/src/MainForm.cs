@@ -364,12 +364,12 @@ namespace Tits
 						}
 						else if (treeView1.SelectedNode.Level == 1)
 						{
-							rec.category = treeView1.SelectedNode.Parent.Tag as string ?? treeView1.SelectedNode.Parent.Text;
+							rec.category = StoredCategory(treeView1.SelectedNode.Parent);
 							rec.author = treeView1.SelectedNode.Text;
 						}
 						else if (treeView1.SelectedNode.Level == 0)
 						{
-							rec.category = treeView1.SelectedNode.Tag as string ?? treeView1.SelectedNode.Text;
+							rec.category = StoredCategory(treeView1.SelectedNode);
 							rec.author = "不明";
 						}
 						else
