@@ -83,30 +83,25 @@ Public Class FileList
         If index < Me.Count - 1 Then index += 1
 
 
-        Dim tempPath As String = Me(index)
-
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getPrevItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
         If index > 0 Then index -= 1
 
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getFirstItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
         index = 0
 
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getLastItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
 
         index = Me.Count - 1
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     ''' <summary>
     ''' Also True for an empty list whose index is -1.
