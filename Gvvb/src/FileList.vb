@@ -49,11 +49,8 @@ Public Class FileList
                     tempextension = ".jpg" Or _
                     tempextension = ".thm" Or _
                     tempextension = ".jpeg" Then
-
-                Else
-                    Continue For
+                    Add(t_path)
                 End If
-                Add(t_path)
             Next
         Else
             Throw New Exception("""" + directory + """が見つかりません。削除か移動された可能性があります。")
@@ -64,12 +61,8 @@ Public Class FileList
                 If Me(i) = path Then
                     index = i
                     Exit For
-                Else
-
                 End If
             Next
-        Else
-
         End If
 
 
