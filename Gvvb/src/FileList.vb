@@ -39,17 +39,16 @@ Public Class FileList
             Dim files() As String = System.IO.Directory.GetFiles(directory)
             ' Name order, as Windows lists a folder; other file systems list in no set order.
             Array.Sort(files, StringComparer.OrdinalIgnoreCase)
-            Dim t_path As String
-            Dim tempextension As String
-            For Each t_path In files
+            Dim extension As String
+            For Each file As String In files
                 ' Lower-cased, so ".JPG" and ".Jpeg" match too.
-                tempextension = System.IO.Path.GetExtension(t_path).ToLower
+                extension = System.IO.Path.GetExtension(file).ToLower
                 ' 余計な拡張子だったらスキップ
                 If _
-                    tempextension = ".jpg" Or _
-                    tempextension = ".thm" Or _
-                    tempextension = ".jpeg" Then
-                    Add(t_path)
+                    extension = ".jpg" Or _
+                    extension = ".thm" Or _
+                    extension = ".jpeg" Then
+                    Add(file)
                 End If
             Next
         Else
