@@ -47,7 +47,6 @@ Public Class FavoriteItem
                 If image <> "" Then
                     If File.Exists(image) = False Then
                         image = ""
-                    Else
                     End If
                 End If
             Catch ex As Exception
@@ -117,7 +116,6 @@ Public Class FavoritesClass
                 End If
                 xr.ReadEndElement()
                 Add(fi)
-            Else
             End If
         End While
         xr.Close()
