@@ -83,7 +83,6 @@ Public Class FavoritesClass
     Public Sub Load()
         Me.Clear()
         Dim fi As FavoriteItem
-        Dim temp As String
         Dim xr As New XmlTextReader(File.OpenText(SavePath))
         ' With no resolver, DTDs and external entities are not fetched.
         xr.XmlResolver = Nothing
@@ -93,14 +92,12 @@ Public Class FavoritesClass
                 fi = New FavoriteItem
                 xr.Read()
                 If xr.IsStartElement("path") Then
-                    temp = xr.ReadString()
-                    fi.path = temp
+                    fi.path = xr.ReadString()
                     xr.ReadEndElement()
                 End If
                 xr.Read()
                 If xr.IsStartElement("image") Then
-                    temp = xr.ReadString()
-                    fi.image = temp
+                    fi.image = xr.ReadString()
                     Try
                         xr.ReadEndElement()
                     Catch ex As Exception
@@ -109,8 +106,7 @@ Public Class FavoritesClass
                 End If
                 xr.Read()
                 If xr.IsStartElement("title") Then
-                    temp = xr.ReadString()
-                    fi.title = temp
+                    fi.title = xr.ReadString()
                     ' An empty title is written as <title />, which has no end tag to read.
                     If xr.IsEmptyElement Then xr.Read() Else xr.ReadEndElement()
                 End If
