@@ -5,10 +5,10 @@ Public Class FavoriteItem
     Public path As String
     Public image As String
     Public title As String
-    Public Sub New(ByVal path1 As String, ByVal image1 As String, ByVal title1 As String)
-        path = path1
-        image = image1
-        title = title1
+    Public Sub New(ByVal path As String, ByVal image As String, ByVal title As String)
+        Me.path = path
+        Me.image = image
+        Me.title = title
     End Sub
     Public Sub New()
         path = ""
