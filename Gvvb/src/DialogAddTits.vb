@@ -22,7 +22,7 @@ Public Class DialogAddTits
     ''' </summary>
     Public Structure TemplateData
         Public caption As String
-        Public autor As String
+        Public author As String
         Public category As Integer
         Public info As String
         Public type As Integer
@@ -72,7 +72,7 @@ Public Class DialogAddTits
             If tmpData.caption Is Nothing Then
                 tmpData.caption = ""
                 tmpData.category = 0
-                tmpData.autor = ""
+                tmpData.author = ""
                 tmpData.info = ""
                 tmpData.tag = 0
                 tmpData.type = 0
@@ -379,7 +379,7 @@ Public Class DialogAddTits
     Private Sub btnTmpSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTmpSave.Click
 
         tmpData.caption = txtTitle.Text
-        tmpData.autor = cmbAuthor.Text
+        tmpData.author = cmbAuthor.Text
         ' The category is saved by index. Text typed without choosing an item from the list is
         ' saved as -1.
         tmpData.category = cmbCategory.SelectedIndex
@@ -403,7 +403,7 @@ Public Class DialogAddTits
             MessageBox.Show("テンプレートデータがありません。", "エラー")
         Else
             txtTitle.Text = tmpData.caption
-            cmbAuthor.Text = tmpData.autor
+            cmbAuthor.Text = tmpData.author
             ' An index of -1 clears the selection. The next line then leaves the category text
             ' empty.
             cmbCategory.SelectedIndex = tmpData.category
