@@ -45,9 +45,7 @@ Public Class DialogAddTits
             If File.Exists(Application.StartupPath & "\Tits.ini") Then
                 ' Only the text after the first '=', up to a second '=' or the line's end, is used. For example,
                 ' "path=C:\a.mdb" gives "C:\a.mdb".
-                Dim Lines As String = File.ReadAllText(Application.StartupPath & "\Tits.ini")
-                Dim Columns As Char() = New Char() {"="c}
-                Dim Words As String() = Lines.Split(Columns)
+                Dim Words As String() = File.ReadAllText(Application.StartupPath & "\Tits.ini").Split("="c)
                 dbpath = Words(1).Split(New Char() {ControlChars.Cr, ControlChars.Lf})(0)
                 ' The path is saved to the settings so later runs without Tits.ini open the same
                 ' database.
@@ -57,8 +55,7 @@ Public Class DialogAddTits
                 dbpath = CStr(My.Settings("TitsPath"))
             End If
 
-            Dim connstr As String = GetConnString(dbpath)
-            conn = New OleDbConnection(connstr)
+            conn = New OleDbConnection(GetConnString(dbpath))
             command = New OleDbCommand
             conn.Open()
             command.Connection = conn
@@ -243,8 +240,7 @@ Public Class DialogAddTits
                 n = reader.GetInt32(0)
                 ' This reuses the shared command, so its CommandText changes for any later caller.
                 Me.command.CommandText = "UPDATE pknumber SET n=" & (n + 1).ToString
-                Dim r As Integer = Me.command.ExecuteNonQuery
-                If r = 0 Then
+                If Me.command.ExecuteNonQuery = 0 Then
                     MessageBox.Show("主キーの更新に失敗しました。", "エラー")
                 End If
             End If
@@ -320,8 +316,7 @@ Public Class DialogAddTits
             Me.command.CommandText = "SELECT category FROM categories"
             reader = Me.command.ExecuteReader
             While reader.Read
-                Dim cat As String = reader.GetString(0)
-                list.Add(cat)
+                list.Add(reader.GetString(0))
             End While
         Catch ex As Exception
         Finally
@@ -345,8 +340,7 @@ Public Class DialogAddTits
             Me.command.CommandText = "SELECT code, info FROM types"
             reader = Me.command.ExecuteReader
             While reader.Read
-                Dim info As String = reader.GetString(1)
-                list.Add(info)
+                list.Add(reader.GetString(1))
             End While
         Catch ex As Exception
             ' The fallback list keeps file at index 0 and directory at index 1. chkDirectory and
