@@ -49,10 +49,10 @@ Public Class DialogAddTits
                 dbpath = Words(1).Split(New Char() {ControlChars.Cr, ControlChars.Lf})(0)
                 ' The path is saved to the settings so later runs without Tits.ini open the same
                 ' database.
-                My.Settings("TitsPath") = dbpath
+                My.Settings.TitsPath = dbpath
                 My.Settings.Save()
             Else
-                dbpath = CStr(My.Settings("TitsPath"))
+                dbpath = My.Settings.TitsPath
             End If
 
             conn = New OleDbConnection(GetConnString(dbpath))

@@ -67,7 +67,7 @@ Public Class FavoritesClass
 
     Public isDirty As Boolean = False
     Sub New()
-        SavePath = Application.UserAppDataPath + "\" + My.Settings("FavoritesFile")
+        SavePath = Application.UserAppDataPath + "\" + My.Settings.FavoritesFile
         ' A missing or unreadable file is ignored; items read before an error stay in the list.
         Try
             Load()
