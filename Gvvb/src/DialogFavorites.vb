@@ -17,9 +17,7 @@ Public Class DialogFavorites
     Private Sub mnuAddCurrentItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddCurrentItem.Click
         Dim ofrm As New DialogAddFavorite
         ' With an empty path, the add dialog keeps its own default.
-        If MyPath = "" Then
-
-        Else
+        If MyPath <> "" Then
             ofrm.Path = MyPath
         End If
 
