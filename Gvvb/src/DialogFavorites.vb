@@ -15,14 +15,14 @@ Public Class DialogFavorites
     End Sub
 
     Private Sub mnuAddCurrentItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAddCurrentItem.Click
-        Dim ofrm As New DialogAddFavorite
+        Dim dlg As New DialogAddFavorite
         ' With an empty path, the add dialog keeps its own default.
         If MyPath <> "" Then
-            ofrm.Path = MyPath
+            dlg.Path = MyPath
         End If
 
-        If ofrm.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim f As New FavoriteItem(ofrm.Path, ofrm.ImagePath, ofrm.Title)
+        If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Dim f As New FavoriteItem(dlg.Path, dlg.ImagePath, dlg.Title)
             If f.Check = True Then
                 MyFavorites.Add(f)
                 MyFavorites.isDirty = True
@@ -95,16 +95,16 @@ Public Class DialogFavorites
 
     Private Sub ShowFavorites()
         Me.ListView1.Items.Clear()
-        For Each obj2 As FavoriteItem In MyFavorites
+        For Each f As FavoriteItem In MyFavorites
             Dim obj As New ListViewItem
-            obj.Text = obj2.title
-            obj.SubItems.Add(obj2.path)
-            obj.SubItems.Add(obj2.image)
+            obj.Text = f.title
+            obj.SubItems.Add(f.path)
+            obj.SubItems.Add(f.image)
             ' An image deleted or moved since it was chosen gets the placeholder too.
-            If obj2.image = "" OrElse Not IO.File.Exists(obj2.image) Then
+            If f.image = "" OrElse Not IO.File.Exists(f.image) Then
                 obj.ImageIndex = 0
             Else
-                ImageList1.Images.Add(Image.FromFile(obj2.image))
+                ImageList1.Images.Add(Image.FromFile(f.image))
                 ImageList2.Images.Add(My.Resources.Image3)
                 obj.ImageIndex = ImageList1.Images.Count - 1
             End If
