@@ -1,10 +1,10 @@
 Public Class DialogFavorites
     Protected MyPath As String
     Protected MyFavorites As FavoritesClass
-    Public Sub New(ByVal path As String, ByRef f As FavoritesClass)
+    Public Sub New(ByVal path As String, ByVal favorites As FavoritesClass)
         InitializeComponent()
         MyPath = path
-        MyFavorites = f
+        MyFavorites = favorites
     End Sub
     Private Sub DialogFavorites_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Index 0 in both image lists is the placeholder for favourites with no image, so it must
