@@ -125,12 +125,12 @@ Public Class DialogFavorites
     ''' This keeps select and remove from acting with no selection.
     ''' </summary>
     Private Sub ContextMenuStrip1_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
-        Dim f As Boolean = True
+        Dim selected As Boolean = True
         If Me.ListView1.SelectedIndices.Count = 0 Then
-            f = False
+            selected = False
         End If
-        Me.mnuSelect.Enabled = f
-        mnuRemove.Enabled = f
+        Me.mnuSelect.Enabled = selected
+        mnuRemove.Enabled = selected
     End Sub
 
     ''' <summary>
