@@ -32,7 +32,7 @@ Public Class DialogUseTits
     ''' <summary>
     ''' True when "do not show again" is ticked, whichever button closed the dialog.
     ''' </summary>
-    Public ReadOnly Property NotUseTITS() As Boolean
+    Public ReadOnly Property NotShowUseTits() As Boolean
         Get
             Return CheckBox1.Checked
         End Get

@@ -79,7 +79,7 @@ Public Class MainForm
         If Not My.Settings.NotShowUseTits Then
             Dim ask As New DialogUseTits("TITSのデータベースに画像を登録します。" & vbCrLf & "TITSを使用しますか？")
             Dim answer As DialogResult = ask.ShowDialog(Me)
-            If ask.NotUseTITS Then
+            If ask.NotShowUseTits Then
                 My.Settings.NotShowUseTits = True
                 My.Settings.Save()
             End If
