@@ -5,10 +5,10 @@ Public Class FavoriteItem
     Public path As String
     Public image As String
     Public title As String
-    Public Sub New(ByVal path1 As String, ByVal image1 As String, ByVal title1 As String)
-        path = path1
-        image = image1
-        title = title1
+    Public Sub New(ByVal path As String, ByVal image As String, ByVal title As String)
+        Me.path = path
+        Me.image = image
+        Me.title = title
     End Sub
     Public Sub New()
         path = ""
@@ -47,7 +47,6 @@ Public Class FavoriteItem
                 If image <> "" Then
                     If File.Exists(image) = False Then
                         image = ""
-                    Else
                     End If
                 End If
             Catch ex As Exception
@@ -68,7 +67,7 @@ Public Class FavoritesClass
 
     Public isDirty As Boolean = False
     Sub New()
-        SavePath = Application.UserAppDataPath + "\" + My.Settings("FavoritesFile")
+        SavePath = Application.UserAppDataPath + "\" + My.Settings.FavoritesFile
         ' A missing or unreadable file is ignored; items read before an error stay in the list.
         Try
             Load()
@@ -84,7 +83,6 @@ Public Class FavoritesClass
     Public Sub Load()
         Me.Clear()
         Dim fi As FavoriteItem
-        Dim temp As String
         Dim xr As New XmlTextReader(File.OpenText(SavePath))
         ' With no resolver, DTDs and external entities are not fetched.
         xr.XmlResolver = Nothing
@@ -94,14 +92,12 @@ Public Class FavoritesClass
                 fi = New FavoriteItem
                 xr.Read()
                 If xr.IsStartElement("path") Then
-                    temp = xr.ReadString()
-                    fi.path = temp
+                    fi.path = xr.ReadString()
                     xr.ReadEndElement()
                 End If
                 xr.Read()
                 If xr.IsStartElement("image") Then
-                    temp = xr.ReadString()
-                    fi.image = temp
+                    fi.image = xr.ReadString()
                     Try
                         xr.ReadEndElement()
                     Catch ex As Exception
@@ -110,14 +106,12 @@ Public Class FavoritesClass
                 End If
                 xr.Read()
                 If xr.IsStartElement("title") Then
-                    temp = xr.ReadString()
-                    fi.title = temp
+                    fi.title = xr.ReadString()
                     ' An empty title is written as <title />, which has no end tag to read.
                     If xr.IsEmptyElement Then xr.Read() Else xr.ReadEndElement()
                 End If
                 xr.ReadEndElement()
                 Add(fi)
-            Else
             End If
         End While
         xr.Close()

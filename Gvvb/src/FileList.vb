@@ -39,21 +39,17 @@ Public Class FileList
             Dim files() As String = System.IO.Directory.GetFiles(directory)
             ' Name order, as Windows lists a folder; other file systems list in no set order.
             Array.Sort(files, StringComparer.OrdinalIgnoreCase)
-            Dim t_path As String
-            Dim tempextension As String
-            For Each t_path In files
+            Dim extension As String
+            For Each file As String In files
                 ' Lower-cased, so ".JPG" and ".Jpeg" match too.
-                tempextension = System.IO.Path.GetExtension(t_path).ToLower
+                extension = System.IO.Path.GetExtension(file).ToLower
                 ' 余計な拡張子だったらスキップ
                 If _
-                    tempextension = ".jpg" Or _
-                    tempextension = ".thm" Or _
-                    tempextension = ".jpeg" Then
-
-                Else
-                    Continue For
+                    extension = ".jpg" Or _
+                    extension = ".thm" Or _
+                    extension = ".jpeg" Then
+                    Add(file)
                 End If
-                Add(t_path)
             Next
         Else
             Throw New Exception("""" + directory + """が見つかりません。削除か移動された可能性があります。")
@@ -64,12 +60,8 @@ Public Class FileList
                 If Me(i) = path Then
                     index = i
                     Exit For
-                Else
-
                 End If
             Next
-        Else
-
         End If
 
 
@@ -83,30 +75,25 @@ Public Class FileList
         If index < Me.Count - 1 Then index += 1
 
 
-        Dim tempPath As String = Me(index)
-
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getPrevItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
         If index > 0 Then index -= 1
 
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getFirstItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
         index = 0
 
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     Public Function getLastItem() As String
         If Me.Count = 0 Or index < 0 Then Return ""
 
         index = Me.Count - 1
-        Dim tempPath As String = Me(index)
-        Return tempPath
+        Return Me(index)
     End Function
     ''' <summary>
     ''' Also True for an empty list whose index is -1.
