@@ -105,7 +105,6 @@ namespace Access2007
 		public int Execute(string sql)
 		{
 			OleDbCommand wcmd = new OleDbCommand(sql, conn1);
-			wcmd.CommandText = sql;
 			int ret = wcmd.ExecuteNonQuery();
 			return ret;	// 戻り値：0以上：成功
 		}
