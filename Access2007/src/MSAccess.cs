@@ -105,8 +105,7 @@ namespace Access2007
 		public int Execute(string sql)
 		{
 			OleDbCommand wcmd = new OleDbCommand(sql, conn1);
-			int ret = wcmd.ExecuteNonQuery();
-			return ret;	// 戻り値：0以上：成功
+			return wcmd.ExecuteNonQuery();	// 戻り値：0以上：成功
 		}
 		// DB接続状態を取得する
 		public System.Data.ConnectionState State
