@@ -392,7 +392,7 @@ namespace TitsHttp
                 flag = tcpClient.Connected;
                 tcpClient.Close();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 tcpClient.Close();
             }
@@ -434,7 +434,7 @@ namespace TitsHttp
                 OutputCGI(response);
             }
 
-            catch (Exception e)
+            catch (Exception)
             {
                 SendText(response, Properties.Resources.ErrorPage);
                 return;
@@ -813,7 +813,7 @@ namespace TitsHttp
                     path = System.Text.Encoding.Default.GetString(buff);
                     isPathString = true;
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
                     //パスの文字列でなければオブジェクト番号として検索
                     if (int.TryParse(req, out objno))
