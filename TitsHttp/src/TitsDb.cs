@@ -151,17 +151,13 @@ namespace TitsHttp
 		public string GetPath(int pk)
 		{
 			command.CommandText = "SELECT [path] FROM titles WHERE n = " + pk.ToString();
-			string ret = null;
-			ret = (string)command.ExecuteScalar();
-			return ret;
+			return (string)command.ExecuteScalar();
 		}
 
 		public string GetTitle(int pk)
 		{
 			command.CommandText = "SELECT [caption] FROM titles WHERE n = " + pk.ToString();
-			string ret = null;
-			ret = (string)command.ExecuteScalar();
-			return ret;
+			return (string)command.ExecuteScalar();
 		}
 
 		// オブジェクト区分を返します（主キー指定）
@@ -179,15 +175,13 @@ namespace TitsHttp
 		public string GetCategory(int pk)
 		{
 			command.CommandText = "SELECT [category] FROM titles WHERE n = " + pk.ToString();
-			string ret = command.ExecuteScalar() as string;
-			return ret;
+			return command.ExecuteScalar() as string;
 		}
 
 		public string GetAuthor(int pk)
 		{
 			command.CommandText = "SELECT [author] FROM titles WHERE n = " + pk.ToString();
-			string ret = command.ExecuteScalar() as string;
-			return ret;
+			return command.ExecuteScalar() as string;
 		}
 
 		public string[] QueryCategories()
