@@ -242,8 +242,8 @@ namespace TitsHttp
 
 		public System.Data.DataTable QueryObject(string cat, string group)
 		{
-			String crireria = "[category]='" + EscapeLiteral(cat) + "' and author='" + EscapeLiteral(group) + "'";
-			return this.Query(crireria);
+			String criteria = "[category]='" + EscapeLiteral(cat) + "' and author='" + EscapeLiteral(group) + "'";
+			return this.Query(criteria);
 		}
 	}
 }
