@@ -288,8 +288,7 @@ namespace TitsHttp
                     break;
 
                 default:
-                    string str = Properties.Resources.ErrorPage;
-                    SendText(response, str);
+                    SendText(response, Properties.Resources.ErrorPage);
                     break;
             }
             msg += request.Url.ToString();
@@ -309,8 +308,7 @@ namespace TitsHttp
 
         public string getNow()
         {
-            DateTime nowdate = DateTime.Now;
-            return nowdate.ToShortDateString() + " " + DateTime.Now.ToShortTimeString();
+            return DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString();
         }//getNow()
 
         //状態表示通知
@@ -450,8 +448,7 @@ namespace TitsHttp
             {
                 t = text.Substring(text.IndexOf("\r\n") + 1);
             }
-            char[] charBuff = t.ToCharArray();
-            byte[] buffer = Encoding.Default.GetBytes(charBuff);
+            byte[] buffer = Encoding.Default.GetBytes(t);
 
             response.ContentLength64 = buffer.Length;
             Stream output = response.OutputStream;
@@ -569,7 +566,6 @@ namespace TitsHttp
         {
             bool flag = false;  //フィールドを結合して入れ替える
             string val;         // フィールド値
-            string query = "";
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
@@ -718,9 +714,7 @@ namespace TitsHttp
                 }//if
             }//foreach
 
-            query = qstr.ToString();
-            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー", values.ToArray());
-            return outputStr;
+            return page.QueryTitles(qstr.ToString(), "Titlesテーブルに対するクエリー", values.ToArray());
 
         }//DoQuery(InputClass input)
 
@@ -781,11 +775,8 @@ namespace TitsHttp
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
-            string path = input.ReqString.Substring(input.ReqString.IndexOf("?") + 1);
-            byte[] buff = Convert.FromBase64String(path);
-            string outputStr = page.ShowImagePage("", path);
-
-            return outputStr;
+            string b64 = input.ReqString.Substring(input.ReqString.IndexOf("?") + 1);
+            return page.ShowImagePage("", b64);
         }
 
         internal void DoImage(InputClass input, HttpListenerResponse response)
@@ -856,26 +847,21 @@ namespace TitsHttp
         internal string DoIndex(HttpListenerResponse response)
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            string outputStr = page.ShowCategories();
-            return outputStr;
+            return page.ShowCategories();
         }
 
         internal string DoGroups(InputClass input, HttpListenerResponse response)
         {
-            string outputStr;
             string reqstr = input.GetQueryContent();                //GETで提出したとき
             byte[] buff = Convert.FromBase64String(reqstr);
             string category = System.Text.Encoding.Default.GetString(buff);
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            outputStr = page.ShowGroups(category);
-
-            return outputStr;
+            return page.ShowGroups(category);
         }//DoGroups(InputClass input, HttpListenerResponse response)
 
         internal string DoObjList(InputClass input, HttpListenerResponse response)
         {
-            string outputStr;
             string reqstr = input.GetQueryContent();                //GETで提出したとき
             byte[] buff = Convert.FromBase64String(reqstr);
             string str = System.Text.Encoding.Default.GetString(buff);
@@ -904,18 +890,14 @@ namespace TitsHttp
             }
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            outputStr = page.ShowObjects(category, grpname);
-
-            return outputStr;
+            return page.ShowObjects(category, grpname);
         }//DoObjList(InputClass input, HttpListenerResponse response)
 
 
         internal string DoConfig()
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-
-            string outputStr = page.ShowConfig(this.Port, this.HomeDirectory);
-            return outputStr;
+            return page.ShowConfig(this.Port, this.HomeDirectory);
         }
 
 
