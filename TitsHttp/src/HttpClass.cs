@@ -188,13 +188,13 @@ namespace TitsHttp
         }//loop()
 
         //データ待ち受けのコールバック
-        public void work(object result)
+        public void work(IAsyncResult result)
         {
             requestNo++;
             string msg = this.getNow() + ": " + requestNo + ": ";
 
             //非同期で作られたリスナインスタンス
-            HttpListener listener = ((IAsyncResult)result).AsyncState as HttpListener;
+            HttpListener listener = result.AsyncState as HttpListener;
 
             //受け取る態勢が整っていないときはリターン
             if (listener == null)
@@ -210,7 +210,7 @@ namespace TitsHttp
             }
 
             //リクエストを受け取るためのコンテキストを取得 
-            var context = listener.EndGetContext((IAsyncResult)result);
+            var context = listener.EndGetContext(result);
 
             //リクエストをInputクラスで解釈 
             var request = context.Request;
@@ -293,7 +293,7 @@ namespace TitsHttp
             }
             msg += request.Url.ToString();
             showStatus(msg);
-        }//work(object result)
+        }//work(IAsyncResult result)
 
         private void SendText(HttpListenerResponse response, string text)
         {
