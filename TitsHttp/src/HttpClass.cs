@@ -866,27 +866,27 @@ namespace TitsHttp
             byte[] buff = Convert.FromBase64String(reqstr);
             string str = System.Text.Encoding.Default.GetString(buff);
 
-            string[] s1 = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
-            string[] s1_1 = s1[0].Split(new char[] { '=' }, 2);
-            string[] s1_2 = s1[1].Split(new char[] { '=' }, 2);
+            string[] pairs = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
+            string[] first = pairs[0].Split(new char[] { '=' }, 2);
+            string[] second = pairs[1].Split(new char[] { '=' }, 2);
             string category = "";
-            if (s1_1[0].Trim() == "cat")
+            if (first[0].Trim() == "cat")
             {
-                category = s1_1[1];
+                category = first[1];
             }
-            else if (s1_2[0].Trim() == "cat")
+            else if (second[0].Trim() == "cat")
             {
-                category = s1_2[1];
+                category = second[1];
             }
 
             string grpname = "";
-            if (s1_1[0].Trim() == "g")
+            if (first[0].Trim() == "g")
             {
-                grpname = s1_1[1];
+                grpname = first[1];
             }
-            else if (s1_2[0].Trim() == "g")
+            else if (second[0].Trim() == "g")
             {
-                grpname = s1_2[1];
+                grpname = second[1];
             }
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
@@ -924,7 +924,7 @@ namespace TitsHttp
         internal byte[] ConvertToByte(string s)
         {
             if(s.Length==0) return null;
-            List<byte>test=new List<byte>();
+            List<byte>bytes=new List<byte>();
             string s1 = s.ToUpper();            //入力は文字列（英語、16進数のみ）
             int j = 0;
             do
@@ -938,19 +938,19 @@ namespace TitsHttp
                         string ss = s1.Substring(j + 1, 2);
                         //16=10%2,   C3
                         byte cc = byte.Parse(ss, System.Globalization.NumberStyles.HexNumber);
-                        test.Add(cc);
+                        bytes.Add(cc);
                         j += 2;
                     }
                 }
                 else
                 {
                     //'%C'
-                    test.Add((byte)(s1[j] & 0xff));
+                    bytes.Add((byte)(s1[j] & 0xff));
                 }
                 j++;
             } while (j < s1.Length);
 
-            return test.ToArray();
+            return bytes.ToArray();
 
         }//ConvertToByte(string s)
 
@@ -973,8 +973,8 @@ namespace TitsHttp
             byte[] bytes = ConvertToByte(x);    //x はスペースを含んでもいいが、%2520を使う
             if (bytes == null) return "";
 
-            System.Text.UTF8Encoding utf8BOM = new System.Text.UTF8Encoding();  
-            System.Text.Decoder dec = utf8BOM.GetDecoder();
+            System.Text.UTF8Encoding utf8 = new System.Text.UTF8Encoding();  
+            System.Text.Decoder dec = utf8.GetDecoder();
             int bytesUsed = 0, charsUsed = 0;
             bool completed = false;
             dec.Convert(bytes, 0, bytes.Length, chars, 0, chars.Length, true,
