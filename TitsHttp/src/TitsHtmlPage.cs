@@ -192,12 +192,12 @@ namespace TitsHttp
             byte[] bytes = Convert.FromBase64String(b64);
             string decString = Encoding.Default.GetString(bytes);
 
-            string[] split = System.Text.RegularExpressions.Regex.Split(decString, "&(?=pk=)");
-            string[] split2 = split[0].Split(new char[] { '=' }, 2);
-            string[] split3 = split[1].Split('=');
+            string[] pairs = System.Text.RegularExpressions.Regex.Split(decString, "&(?=pk=)");
+            string[] fPair = pairs[0].Split(new char[] { '=' }, 2);
+            string[] pkPair = pairs[1].Split('=');
 
-            string path = split2[1];
-            string pk = split3[1];
+            string path = fPair[1];
+            string pk = pkPair[1];
 
             string strDir = Path.GetDirectoryName(path);
 
@@ -254,10 +254,10 @@ namespace TitsHttp
             CrLf();
            
 			bytes = Encoding.Default.GetBytes (path);
-			string hash = Convert.ToBase64String (bytes);
+			string encodedPath = Convert.ToBase64String (bytes);
 			
 			add("<img src=\"");
-			add( "image.cmd?" + hash);
+			add( "image.cmd?" + encodedPath);
 			add("\" />\r\n");
 			addTag ("p", "&nbsp;");
 			addTag ("p", "&nbsp;");
@@ -428,21 +428,21 @@ namespace TitsHttp
 
             CrLf();
 
-            string[] group = titsDb.QueryCategories ();       
+            string[] categories = titsDb.QueryCategories ();       
 
-			if (group == null) {
+			if (categories == null) {
 				addTag ("p", "分類が存在しません。データベース･テーブルが空の可能性があります。");
 
 			} else {
 			
 	            add2("<ul>");   
 
-	            foreach (string g in group)
+	            foreach (string cat in categories)
 	            {   
-					byte[] bytes = System.Text.Encoding.Default.GetBytes ( g );
+					byte[] bytes = System.Text.Encoding.Default.GetBytes ( cat );
 					string strCat = Convert.ToBase64String (bytes);
 				
-					string str = new HRef("groups.cmd?" + strCat, g, false).ToString();	
+					string str = new HRef("groups.cmd?" + strCat, cat, false).ToString();	
 					
 					addTag ("li", str);
 	            }
@@ -551,9 +551,9 @@ namespace TitsHttp
             add("<p>");
 
 			byte[] ba = System.Text.Encoding.Default.GetBytes (cat);
-			string baCat = Convert.ToBase64String (ba);
+			string strCat = Convert.ToBase64String (ba);
 
-            add(new HRef("groups.cmd?" + baCat, "もどる", false).ToString());
+            add(new HRef("groups.cmd?" + strCat, "もどる", false).ToString());
 			add("&nbsp;");
 			add(new HRef("/index.html", "ホーム", false).ToString());
 			
@@ -659,21 +659,21 @@ namespace TitsHttp
 					ba = System.Text.Encoding.Default.GetBytes ("f=" + p + "&pk=" + pk.ToString());
 					string img = Convert.ToBase64String (ba);
 								
-					string href = null;
+					string thumbImg = null;
 					string thumbPath = parent + "\\thumb\\" + filename;
 					
 					if (File.Exists (thumbPath)) {
 						
 						ba = System.Text.Encoding.Default.GetBytes (thumbPath);
-						string thumbHash = Convert.ToBase64String (ba);
+						string encodedThumb = Convert.ToBase64String (ba);
 						
-						href = "<img src=\"image.cmd?" + thumbHash + "\" border=\"1\" />"; 
+						thumbImg = "<img src=\"image.cmd?" + encodedThumb + "\" border=\"1\" />"; 
 					} else {
-						href = "<img src=\"image.cmd?0" + "\" border=\"1\" />";
+						thumbImg = "<img src=\"image.cmd?0" + "\" border=\"1\" />";
 					}
 					
 					
-					HRef a = new HRef ("object.cmd?" + img, href, false); 
+					HRef a = new HRef ("object.cmd?" + img, thumbImg, false); 
 
 					add2 (a.ToString () + "</td>");   
 					
