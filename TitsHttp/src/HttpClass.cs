@@ -188,13 +188,13 @@ namespace TitsHttp
         }//loop()
 
         //データ待ち受けのコールバック
-        public void work(object result)
+        public void work(IAsyncResult result)
         {
             requestNo++;
             string msg = this.getNow() + ": " + requestNo + ": ";
 
             //非同期で作られたリスナインスタンス
-            HttpListener listener = ((IAsyncResult)result).AsyncState as HttpListener;
+            HttpListener listener = result.AsyncState as HttpListener;
 
             //受け取る態勢が整っていないときはリターン
             if (listener == null)
@@ -210,7 +210,7 @@ namespace TitsHttp
             }
 
             //リクエストを受け取るためのコンテキストを取得 
-            var context = listener.EndGetContext((IAsyncResult)result);
+            var context = listener.EndGetContext(result);
 
             //リクエストをInputクラスで解釈 
             var request = context.Request;
@@ -288,13 +288,12 @@ namespace TitsHttp
                     break;
 
                 default:
-                    string str = Properties.Resources.ErrorPage;
-                    SendText(response, str);
+                    SendText(response, Properties.Resources.ErrorPage);
                     break;
             }
             msg += request.Url.ToString();
             showStatus(msg);
-        }//work(object result)
+        }//work(IAsyncResult result)
 
         private void SendText(HttpListenerResponse response, string text)
         {
@@ -309,8 +308,7 @@ namespace TitsHttp
 
         public string getNow()
         {
-            DateTime nowdate = DateTime.Now;
-            return nowdate.ToShortDateString() + " " + DateTime.Now.ToShortTimeString();
+            return DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToShortTimeString();
         }//getNow()
 
         //状態表示通知
@@ -392,7 +390,7 @@ namespace TitsHttp
                 flag = tcpClient.Connected;
                 tcpClient.Close();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
                 tcpClient.Close();
             }
@@ -434,7 +432,7 @@ namespace TitsHttp
                 OutputCGI(response);
             }
 
-            catch (Exception e)
+            catch (Exception)
             {
                 SendText(response, Properties.Resources.ErrorPage);
                 return;
@@ -450,8 +448,7 @@ namespace TitsHttp
             {
                 t = text.Substring(text.IndexOf("\r\n") + 1);
             }
-            char[] charBuff = t.ToCharArray();
-            byte[] buffer = Encoding.Default.GetBytes(charBuff);
+            byte[] buffer = Encoding.Default.GetBytes(t);
 
             response.ContentLength64 = buffer.Length;
             Stream output = response.OutputStream;
@@ -569,7 +566,6 @@ namespace TitsHttp
         {
             bool flag = false;  //フィールドを結合して入れ替える
             string val;         // フィールド値
-            string query = "";
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
@@ -718,9 +714,7 @@ namespace TitsHttp
                 }//if
             }//foreach
 
-            query = qstr.ToString();
-            string outputStr = page.QueryTitles(query, "Titlesテーブルに対するクエリー", values.ToArray());
-            return outputStr;
+            return page.QueryTitles(qstr.ToString(), "Titlesテーブルに対するクエリー", values.ToArray());
 
         }//DoQuery(InputClass input)
 
@@ -781,11 +775,8 @@ namespace TitsHttp
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
 
-            string path = input.ReqString.Substring(input.ReqString.IndexOf("?") + 1);
-            byte[] buff = Convert.FromBase64String(path);
-            string outputStr = page.ShowImagePage("", path);
-
-            return outputStr;
+            string b64 = input.ReqString.Substring(input.ReqString.IndexOf("?") + 1);
+            return page.ShowImagePage("", b64);
         }
 
         internal void DoImage(InputClass input, HttpListenerResponse response)
@@ -813,7 +804,7 @@ namespace TitsHttp
                     path = System.Text.Encoding.Default.GetString(buff);
                     isPathString = true;
                 }
-                catch (Exception ex)
+                catch (Exception)
                 {
                     //パスの文字列でなければオブジェクト番号として検索
                     if (int.TryParse(req, out objno))
@@ -856,66 +847,57 @@ namespace TitsHttp
         internal string DoIndex(HttpListenerResponse response)
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            string outputStr = page.ShowCategories();
-            return outputStr;
+            return page.ShowCategories();
         }
 
         internal string DoGroups(InputClass input, HttpListenerResponse response)
         {
-            string outputStr;
             string reqstr = input.GetQueryContent();                //GETで提出したとき
             byte[] buff = Convert.FromBase64String(reqstr);
             string category = System.Text.Encoding.Default.GetString(buff);
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            outputStr = page.ShowGroups(category);
-
-            return outputStr;
+            return page.ShowGroups(category);
         }//DoGroups(InputClass input, HttpListenerResponse response)
 
         internal string DoObjList(InputClass input, HttpListenerResponse response)
         {
-            string outputStr;
             string reqstr = input.GetQueryContent();                //GETで提出したとき
             byte[] buff = Convert.FromBase64String(reqstr);
             string str = System.Text.Encoding.Default.GetString(buff);
 
-            string[] s1 = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
-            string[] s1_1 = s1[0].Split(new char[] { '=' }, 2);
-            string[] s1_2 = s1[1].Split(new char[] { '=' }, 2);
+            string[] pairs = System.Text.RegularExpressions.Regex.Split(str, "&(?= ?(?:cat|g)=)");
+            string[] first = pairs[0].Split(new char[] { '=' }, 2);
+            string[] second = pairs[1].Split(new char[] { '=' }, 2);
             string category = "";
-            if (s1_1[0].Trim() == "cat")
+            if (first[0].Trim() == "cat")
             {
-                category = s1_1[1];
+                category = first[1];
             }
-            else if (s1_2[0].Trim() == "cat")
+            else if (second[0].Trim() == "cat")
             {
-                category = s1_2[1];
+                category = second[1];
             }
 
             string grpname = "";
-            if (s1_1[0].Trim() == "g")
+            if (first[0].Trim() == "g")
             {
-                grpname = s1_1[1];
+                grpname = first[1];
             }
-            else if (s1_2[0].Trim() == "g")
+            else if (second[0].Trim() == "g")
             {
-                grpname = s1_2[1];
+                grpname = second[1];
             }
 
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-            outputStr = page.ShowObjects(category, grpname);
-
-            return outputStr;
+            return page.ShowObjects(category, grpname);
         }//DoObjList(InputClass input, HttpListenerResponse response)
 
 
         internal string DoConfig()
         {
             TitsHtmlPage page = new TitsHtmlPage(titsDb);
-
-            string outputStr = page.ShowConfig(this.Port, this.HomeDirectory);
-            return outputStr;
+            return page.ShowConfig(this.Port, this.HomeDirectory);
         }
 
 
@@ -942,7 +924,7 @@ namespace TitsHttp
         internal byte[] ConvertToByte(string s)
         {
             if(s.Length==0) return null;
-            List<byte>test=new List<byte>();
+            List<byte>bytes=new List<byte>();
             string s1 = s.ToUpper();            //入力は文字列（英語、16進数のみ）
             int j = 0;
             do
@@ -956,19 +938,19 @@ namespace TitsHttp
                         string ss = s1.Substring(j + 1, 2);
                         //16=10%2,   C3
                         byte cc = byte.Parse(ss, System.Globalization.NumberStyles.HexNumber);
-                        test.Add(cc);
+                        bytes.Add(cc);
                         j += 2;
                     }
                 }
                 else
                 {
                     //'%C'
-                    test.Add((byte)(s1[j] & 0xff));
+                    bytes.Add((byte)(s1[j] & 0xff));
                 }
                 j++;
             } while (j < s1.Length);
 
-            return test.ToArray();
+            return bytes.ToArray();
 
         }//ConvertToByte(string s)
 
@@ -991,8 +973,8 @@ namespace TitsHttp
             byte[] bytes = ConvertToByte(x);    //x はスペースを含んでもいいが、%2520を使う
             if (bytes == null) return "";
 
-            System.Text.UTF8Encoding utf8BOM = new System.Text.UTF8Encoding();  
-            System.Text.Decoder dec = utf8BOM.GetDecoder();
+            System.Text.UTF8Encoding utf8 = new System.Text.UTF8Encoding();  
+            System.Text.Decoder dec = utf8.GetDecoder();
             int bytesUsed = 0, charsUsed = 0;
             bool completed = false;
             dec.Convert(bytes, 0, bytes.Length, chars, 0, chars.Length, true,
