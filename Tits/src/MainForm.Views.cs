@@ -283,7 +283,7 @@ namespace Tits
         {
             // This returns true only if at least one category has a non-empty name; a database
             // that holds nothing but uncategorised entries still counts as empty.
-            bool pandaFound = false;
+            bool namedCategoryFound = false;
             this.btnRefresh.Enabled = true;
             this.treeView1.Nodes.Clear();
             try
@@ -303,7 +303,7 @@ namespace Tits
                     else
                     {
                         tn = this.treeView1.Nodes.Add(category);
-                        pandaFound = true;
+                        namedCategoryFound = true;
                     }
                     tn.ImageIndex = 0;
                     authors = Document.titles.GetAuthors(category);
@@ -335,7 +335,7 @@ namespace Tits
             catch (Exception)
             {
             }
-            return pandaFound;
+            return namedCategoryFound;
         }
         private void ShowListView()
         {
