@@ -739,16 +739,16 @@ namespace Tits
                     TitsHttp.StartInfo.FileName = Path.Combine(Application.StartupPath, Properties.Resources.TitsHttp);
                     TitsHttp.Start();
                     this.mnuWebStartPause.Text = "リスナ停止";
-                    this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerPause);
-                    this.btnWeb.Image = (Image)(Properties.Resources.ListenerPause);
+                    this.mnuWebStartPause.Image = Properties.Resources.ListenerPause;
+                    this.btnWeb.Image = Properties.Resources.ListenerPause;
                     this.btnWeb.Text = "リスナ停止";
                 }
                 else
                 {
                     TitsHttp.Kill();
                     this.mnuWebStartPause.Text = "リスナスタート";
-                    this.btnWeb.Image = (Image)(Properties.Resources.ListenerStart);
-                    this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerStart);
+                    this.btnWeb.Image = Properties.Resources.ListenerStart;
+                    this.mnuWebStartPause.Image = Properties.Resources.ListenerStart;
                     this.btnWeb.Text = "リスナスタート";
                 }
             }
@@ -756,8 +756,8 @@ namespace Tits
             {
                 MessageBox.Show("すでにリスナは停止しています。" + ex.Message, "エラー");
                 this.mnuWebStartPause.Text = "リスナスタート";
-                this.btnWeb.Image = (Image)(Properties.Resources.ListenerStart);
-                this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerStart);
+                this.btnWeb.Image = Properties.Resources.ListenerStart;
+                this.mnuWebStartPause.Image = Properties.Resources.ListenerStart;
                 this.btnWeb.Text = "リスナスタート";
             }
         }

@@ -110,7 +110,7 @@ namespace Tits
 				Document.nodeMarks = new TreeNodeMark();
 
 				ResizeMe();
-				imageList2.ImageSize = new Size((int)Document.settings.IconSize, (int)Document.settings.IconSize);
+				imageList2.ImageSize = new Size(Document.settings.IconSize, Document.settings.IconSize);
 				// Tree and tabs stay disabled until a connection succeeds; only the auto-connect
 				// path enables them.
 				tabControl1.Enabled = false;
