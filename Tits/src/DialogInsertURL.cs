@@ -100,7 +100,7 @@ namespace Tits {
                 // This must come after LoadTypes, which selects index 0. It requires at least four
                 // types; with fewer it throws, the catch below reports it, and the author default
                 // on the next line is skipped.
-                this.cmbType.SelectedIndex = 3;
+                this.cmbType.SelectedIndex = (int)TitleClass.titleType.URL;
                 this.cmbAuthor.Text = "サイト名";
             }
             catch (Exception ex) {

@@ -320,7 +320,7 @@ namespace Tits
 						process1.StartInfo.FileName = Gv;
 						process1.StartInfo.Arguments = path;
 					}
-					else if( CurrentRecord != null && CurrentRecord.type == 2 )
+					else if( CurrentRecord != null && CurrentRecord.type == (int)TitleClass.titleType.FLOPPY_DISK )
 					{  // ボリューム
 						if( MessageBox.Show("ボリュームを開こうとしました。パス名が有効なパスで実際にメディアが適切なドライブに挿入されている"
 							+ "必要があります。\r\nこのボリュームを開きますか?", "確認", 
@@ -654,7 +654,7 @@ namespace Tits
 		private void mnuGetDirInfo_Click(object sender, System.EventArgs e)
 		{
 			// Type 1 is a directory and type 2 is a volume; only these have a folder to list.
-			if( CurrentRecord.type == 1 || CurrentRecord.type == 2 )
+			if( CurrentRecord.type == (int)TitleClass.titleType.DIRECTORY || CurrentRecord.type == (int)TitleClass.titleType.FLOPPY_DISK )
 			{
 				try
 				{
@@ -1075,7 +1075,7 @@ namespace Tits
                         this.process1.StartInfo.Arguments = path;
                         this.process1.Start();
                     }
-                    else if (type == 2)
+                    else if (type == (int)TitleClass.titleType.FLOPPY_DISK)
                     {  // ボリューム
                         if (MessageBox.Show("ボリュームを開こうとしました。パス名が有効なパスで実際にメディアが適切なドライブに挿入されている"
                             + "必要があります。\r\nこのボリュームを開きますか?", "確認",

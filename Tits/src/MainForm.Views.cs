@@ -430,13 +430,13 @@ namespace Tits
                     {
                         switch (newType)
                         {
-                            case 1:
+                            case (int)TitleClass.titleType.DIRECTORY:
                                 lv.ImageKey = "FOLDER";
                                 break;
-                            case 2:
+                            case (int)TitleClass.titleType.FLOPPY_DISK:
                                 lv.ImageKey = "FD";
                                 break;
-                            case 3:
+                            case (int)TitleClass.titleType.URL:
                                 lv.ImageKey = "URL";
                                 break;
                             default:

@@ -342,7 +342,7 @@ namespace Tits
 						if ((fi.Attributes & FileAttributes.Directory) != 0)
 						{
 							caption = fi.Name;
-							rec.type = 1; // ディレクトリ
+							rec.type = (int)TitleClass.titleType.DIRECTORY; // ディレクトリ
 						}
 						else
 						{
