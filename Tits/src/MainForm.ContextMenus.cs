@@ -6,6 +6,7 @@ namespace Tits
 	using System.Security.Permissions;
 	using System.Text;
 	using System.Windows.Forms;
+	using Tits.Function;
 
 	public partial class MainForm : System.Windows.Forms.Form
 	{
@@ -115,7 +116,7 @@ namespace Tits
 				{
 					// A return value of zero counts as success; any other value is reported as a
 					// failure.
-					if (Document.titles.UpdateInfo(n, newinfo) == 0)
+					if (Document.titles.UpdateInfo(n, newinfo) == ErrorCode.SUCCESS)
 					{
 						MessageBox.Show("レコード'" + n.ToString() + "'の情報を更新しました。(注意)表示は自動的に更新されません。",
 							"結果");

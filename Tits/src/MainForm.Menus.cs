@@ -8,6 +8,7 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 using System.Data.OleDb;
+using Tits.Function;
 
 namespace Tits
 {
@@ -56,7 +57,7 @@ namespace Tits
 			try
 			{
 				// Delete returns 0 on success; any other value is reported as a failure.
-				if( Document.titles.Delete(CurrentRecord.n) == 0 ) 
+				if( Document.titles.Delete(CurrentRecord.n) == ErrorCode.SUCCESS ) 
 				{
 					this.statusLabel2.Text = "削除に成功しました。";
 					// The remaining rows of the deleted item's category and group are queried
@@ -465,7 +466,7 @@ namespace Tits
                     // Execute returns 0 on success. The view is refreshed afterwards whether the
                     // command succeeded or reported an error.
                     int returnValue = Document.titles.Execute(dlg.SQL);
-                    if (returnValue == 0)
+                    if (returnValue == ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("コマンドの実行が終了しました。", "結果");
                     }
@@ -680,7 +681,7 @@ namespace Tits
 						{
 							sb.Append(file + "\r\n");
 						}
-						if( Document.titles.UpdateInfo(CurrentRecord.n, sb.ToString()) == 0 )
+						if( Document.titles.UpdateInfo(CurrentRecord.n, sb.ToString()) == ErrorCode.SUCCESS )
 						{
 							MessageBox.Show("レコード番号'" + CurrentRecord.n.ToString() + "'の情報フィールドが更新されました。\r\n"
 								+ "(注意) 表示は自動的に更新されません。", 
@@ -824,7 +825,7 @@ namespace Tits
                     // parent, so it is only valid for group nodes.
                     int returnValue = Document.titles.MoveNodes(StoredCategory(treeView1.SelectedNode.Parent), treeView1.SelectedNode.Text, dlg.NodeName);
 
-                    if (returnValue != 0)
+                    if (returnValue != ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("項目の移動に失敗しました。", "エラー");
                     }
@@ -935,7 +936,7 @@ namespace Tits
                     }
                     // A null group deletes the whole category; a non-null group deletes only that
                     // group.
-                    if (Document.titles.Delete(category, author) != 0)
+                    if (Document.titles.Delete(category, author) != ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("ノードの削除に失敗しました。", "結果");
                     }

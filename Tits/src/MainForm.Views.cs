@@ -5,6 +5,7 @@ using System.Drawing;
 using System.Text;
 using System.IO;
 using System.Windows.Forms;
+using Tits.Function;
 
 namespace Tits
 {
@@ -65,7 +66,7 @@ namespace Tits
                 }
                 // Any nonzero result from the update calls is treated as failure, and the label
                 // edit is cancelled, so the tree keeps the name that the database has.
-                if (result != 0)
+                if (result != ErrorCode.SUCCESS)
                 {
                     e.CancelEdit = true;
                     System.Windows.Forms.MessageBox.Show("変更中にエラーが見つかりました。", "エラー");
@@ -1057,7 +1058,7 @@ namespace Tits
             {
                 try
                 {
-                    if (Document.titles.Insert(dlg.Record) == 0)
+                    if (Document.titles.Insert(dlg.Record) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが追加されました。";
                         // The list is refreshed before the tree is rebuilt and then reselected;
@@ -1087,7 +1088,7 @@ namespace Tits
             {
                 try
                 {
-                    if (Document.titles.Insert(dlg.Record) == 0)
+                    if (Document.titles.Insert(dlg.Record) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが追加されました。";
                         ShowListView();
@@ -1121,7 +1122,7 @@ namespace Tits
             dlg.Record = CurrentRecord;
             if (dlg.ShowDialog() == DialogResult.OK)
             {
-                if (Document.titles.Update(dlg.Record) == 0)
+                if (Document.titles.Update(dlg.Record) == ErrorCode.SUCCESS)
                 {
                     statusLabel2.Text = "更新に成功しました。";
                     // The edited record is written back to the row's slot before the list is
@@ -1160,7 +1161,7 @@ namespace Tits
                     }
                     // Setting n to 0 marks the record as new, so Insert assigns a new key.
                     rec.n = 0;
-                    if (Document.titles.Insert(rec) == 0)
+                    if (Document.titles.Insert(rec) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが複製されました。";
                         ShowListView();
