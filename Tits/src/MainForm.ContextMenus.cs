@@ -103,16 +103,14 @@ namespace Tits
 		/// </summary>
 		private void mnuInformation_Click(object sender, EventArgs e)
 		{
-			string path;
-			path = CurrentRecord.info;
+			string path = CurrentRecord.info;
 
 			try
 			{
-				FormInfomation dialog = infoWindow;
 				// The handler is reassigned on every open, so a save from the info window updates
 				// the record it was opened for, whatever is selected by then.
 				int n = CurrentRecord.n;
-				dialog.OnUpdateInfo = delegate(string newinfo)
+				infoWindow.OnUpdateInfo = delegate(string newinfo)
 				{
 					// A return value of zero counts as success; any other value is reported as a
 					// failure.

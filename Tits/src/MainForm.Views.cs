@@ -157,18 +157,15 @@ namespace Tits
                 if (listView1.SelectedItems.Count > 0 && treeView1.SelectedNode.Level > 0)
                 {
                     StringBuilder sb = new StringBuilder();
-                    string s;
                     foreach (ListViewItem lv in listView1.SelectedItems)
                     {
-                        s = lv.SubItems[2].Text;
-                        sb.Append(s);
+                        sb.Append(lv.SubItems[2].Text);
                         sb.Append('\t');
                     }
                     // Removes the trailing tab, so "a\tb\t" becomes "a\tb". The selection count
                     // was checked above, so at least one tab is always there to remove.
                     sb.Remove(sb.Length - 1, 1);
-                    s = sb.ToString();
-                    DoDragDrop(s, DragDropEffects.Copy);
+                    DoDragDrop(sb.ToString(), DragDropEffects.Copy);
                 }
             }
         }
@@ -366,15 +363,12 @@ namespace Tits
             {
                 this.imageList2.Images.Add(Tits.Properties.Resources.Authors);
             }
-            // index is counted up but never read.
-            int index = 1;
             ListViewItem lv;
             foreach (TreeNode cat in this.treeView1.SelectedNode.Nodes)
             {
                 lv = new ListViewItem();
                 lv.Text = "";
                 lv.SubItems.Add(cat.Text);
-                index++;
                 // An ImageKey is used here even though the image was added without a key.
                 lv.ImageKey = "Authors";
                 listView1.Items.Add(lv);
@@ -1149,9 +1143,8 @@ namespace Tits
             {
                 try
                 {
-                    TitleClass.TitleRecord rec = new TitleClass.TitleRecord();
                     // A copy of the current record, so that the edits below leave the cached record as it is.
-                    rec = new TitleClass.TitleRecord { caption = CurrentRecord.caption, path = CurrentRecord.path, image = CurrentRecord.image, info = CurrentRecord.info, type = CurrentRecord.type, tag = CurrentRecord.tag };
+                    TitleClass.TitleRecord rec = new TitleClass.TitleRecord { caption = CurrentRecord.caption, path = CurrentRecord.path, image = CurrentRecord.image, info = CurrentRecord.info, type = CurrentRecord.type, tag = CurrentRecord.tag };
                     rec.category = dlg.Category;
                     rec.author = dlg.Author;
                     if (dlg.Author == "")

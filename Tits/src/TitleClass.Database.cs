@@ -826,8 +826,7 @@ namespace Tits
                 {
                     int n = rd.GetInt32(0);
                     string s = rd.GetString(1);
-                    string x = s + "," + n.ToString();
-                    ls.Add(x);
+                    ls.Add(s + "," + n.ToString());
                 }
 
                 rd.Close();
