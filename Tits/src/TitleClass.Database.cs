@@ -210,9 +210,9 @@ namespace Tits
                 string pa = rec.path.Replace("'", "''");
                 string im = rec.image.Replace("'", "''");
                 string au = rec.author.Replace("'", "''");
-                string ca2 = rec.category.Replace("'", "''");
+                string cat = rec.category.Replace("'", "''");
 
-                if ((au == "") || (ca2 == "") || (pa == ""))
+                if ((au == "") || (cat == "") || (pa == ""))
                 {
                     return -1;
                 }
@@ -224,7 +224,7 @@ namespace Tits
                     rec.n = this.GetNumber();
                 }
 
-                object[] param = { rec.n, ca, pa, im, au, ca2, inf, rec.type, rec.tag, tstamp };
+                object[] param = { rec.n, ca, pa, im, au, cat, inf, rec.type, rec.tag, tstamp };
 
                 command1.CommandText = string.Format(TitleClass.InsertCommand, param);
                 
@@ -308,16 +308,16 @@ namespace Tits
                 string pa = rec.path.Replace("'", "''");
                 string im = rec.image.Replace("'", "''");
                 string au = rec.author.Replace("'", "''");
-                string ca2 = rec.category.Replace("'", "''");
+                string cat = rec.category.Replace("'", "''");
 
-                if ((au == "") || (ca2 == "") || (pa == ""))
+                if ((au == "") || (cat == "") || (pa == ""))
                 {
                     return -1;
                 }
 
                 string inf = rec.info.Replace("'", "''");
 
-                object[] param = { rec.n, ca, pa, im, au, ca2, inf, rec.type, rec.tag };
+                object[] param = { rec.n, ca, pa, im, au, cat, inf, rec.type, rec.tag };
 
                 command1.CommandText = string.Format(TitleClass.UpdateCommand, param);
                 
@@ -511,9 +511,9 @@ namespace Tits
             {
                 command1.CommandText = "DELETE FROM [titles] WHERE n = " + n.ToString();
 
-                int o = command1.ExecuteNonQuery();
+                int nRow = command1.ExecuteNonQuery();
                 
-                if (o == 0)
+                if (nRow == 0)
                 {
                     ret = -1;
                 }
@@ -965,25 +965,25 @@ namespace Tits
 
                 foreach (System.Data.DataRow drow in ds.Tables[0].Rows)
                 {
-                    string x = "[path]";
-                    string z = drow[1].ToString();
+                    string column = "[path]";
+                    string path = drow[1].ToString();
 
                     if (data.Thumbnail)
                     {
                         if (drow[2] is System.DBNull)
                         {
-                            z = "";
+                            path = "";
                         }
                         else
                         {
-                            z = drow[2].ToString();
+                            path = drow[2].ToString();
                         }
 
-                        x = "[image]";
+                        column = "[image]";
                     }
 
-                    z = z.Replace(data.OldPath, data.NewPath);
-                    System.Data.OleDb.OleDbCommand cmd = this.CreateCommand("UPDATE [titles] SET " + x + "=? WHERE n=" + drow[0], z);
+                    path = path.Replace(data.OldPath, data.NewPath);
+                    System.Data.OleDb.OleDbCommand cmd = this.CreateCommand("UPDATE [titles] SET " + column + "=? WHERE n=" + drow[0], path);
                     cmd.ExecuteNonQuery();
                 }
 	        }
