@@ -492,11 +492,11 @@ namespace Tits
 			int idx = dataGridView1.SelectedCells[0].RowIndex;
 			// The new-row placeholder holds no item to find.
 			if (dataGridView1.Rows[idx].IsNewRow) return;
-			// Column 5 holds the category id and column 4 the author, and both are used to find
+			// Column 5 holds the category and column 4 the author, and both are used to find
 			// the tree node before switching to the list tab.
-			string catid = dataGridView1.Rows[idx].Cells[5].Value.ToString();
+			string category = dataGridView1.Rows[idx].Cells[5].Value.ToString();
 			string author = dataGridView1.Rows[idx].Cells[4].Value.ToString();
-			this.SelectTreeNode(catid, author);
+			this.SelectTreeNode(category, author);
 			tabControl1.SelectedIndex = 0;
 		}
 

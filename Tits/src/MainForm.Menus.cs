@@ -63,14 +63,14 @@ namespace Tits
 					// The remaining rows of the deleted item's category and group are queried
 					// before the views are rebuilt. This lets the tree reselect that node only if
 					// it still exists after the delete.
-					DataTable dr =
+					DataTable remaining =
 						Document.titles.Query("category='" + 
 						(curCategory ?? "").Replace("'", "''") + "' AND " +
 						"author='" + (curAuthor ?? "").Replace("'", "''") + "'");
 					
 					ShowListView();
 					ShowTreeView();
-					if( dr.Rows.Count > 0 )
+					if( remaining.Rows.Count > 0 )
 					{
 						SelectTreeNode(curCategory, curAuthor);
 					}
@@ -958,8 +958,8 @@ namespace Tits
                     }
                     else
                     {
-                        string[] auhtors = Document.titles.GetAuthors(category);
-                        if (auhtors.Length > 0)
+                        string[] authors = Document.titles.GetAuthors(category);
+                        if (authors.Length > 0)
                         {
                             // If the category still has groups, the selection moves to the parent
                             // category, and its first child is then selected. Otherwise the first

@@ -364,11 +364,11 @@ namespace Tits
                 this.imageList2.Images.Add(Tits.Properties.Resources.Authors);
             }
             ListViewItem lv;
-            foreach (TreeNode cat in this.treeView1.SelectedNode.Nodes)
+            foreach (TreeNode authorNode in this.treeView1.SelectedNode.Nodes)
             {
                 lv = new ListViewItem();
                 lv.Text = "";
-                lv.SubItems.Add(cat.Text);
+                lv.SubItems.Add(authorNode.Text);
                 // An ImageKey is used here even though the image was added without a key.
                 lv.ImageKey = "Authors";
                 listView1.Items.Add(lv);
