@@ -468,9 +468,6 @@ namespace Tits
                                 catch (Exception)
                                 {
                                 }
-                                finally
-                                {
-                                }
                                 break;
                         }
                     }

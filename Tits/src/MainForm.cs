@@ -539,7 +539,7 @@ namespace Tits
 
 		private void mnuTool1_DropDownOpening(object sender, EventArgs e)
 		{
-			mnuSection1.Enabled = Document.titles == null ? false : true;
+			mnuSection1.Enabled = Document.titles != null;
 			mnuSection2.Enabled = mnuSection1.Enabled;
 			mnuToolUpdate.Enabled = mnuSection1.Enabled;
 			mnuToolRegister.Enabled = mnuSection1.Enabled;
