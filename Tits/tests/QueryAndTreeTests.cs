@@ -8,7 +8,7 @@ using Tits;
 using Xunit;
 using static UiDriver;
 
-/// <summary>Issue 5, jobs 4-6: the query grid, the list's copy/properties/status bar, and the tree's jobs.</summary>
+/// <summary>The query grid, the list's copy/properties/status bar, and the tree's jobs.</summary>
 public class QueryAndTreeTests : TitsFixture
 {
     DataGridView Grid { get { return F<DataGridView>("dataGridView1"); } }
