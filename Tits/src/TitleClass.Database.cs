@@ -1,3 +1,5 @@
+using Tits.Function;
+
 namespace Tits
 {
     public partial class TitleClass
@@ -199,7 +201,7 @@ namespace Tits
         /// <returns>成功：0</returns>
         public int Insert(TitleRecord rec)
         {
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -299,7 +301,7 @@ namespace Tits
         public int Update(TitleRecord rec)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -350,7 +352,7 @@ namespace Tits
                 return -1;
             }
             
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -386,7 +388,7 @@ namespace Tits
                 return -1;
             }
             
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -418,7 +420,7 @@ namespace Tits
         public int UpdateInfo(int n, string v, bool append)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -474,7 +476,7 @@ namespace Tits
         public int MoveNodes(string cat_Before, string author, string cat_After)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -505,7 +507,7 @@ namespace Tits
         public int Delete(int n)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -537,7 +539,7 @@ namespace Tits
         public int Delete(string category, string author)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -576,7 +578,7 @@ namespace Tits
         /// <returns>成功：0、失敗：-1</returns>
         public int DeleteTimeStamp(int tstamp)
         {
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -873,7 +875,7 @@ namespace Tits
         public int Execute(string cmdText)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
