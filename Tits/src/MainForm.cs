@@ -110,7 +110,7 @@ namespace Tits
 				Document.nodeMarks = new TreeNodeMark();
 
 				ResizeMe();
-				imageList2.ImageSize = new Size((int)Document.settings.IconSize, (int)Document.settings.IconSize);
+				imageList2.ImageSize = new Size(Document.settings.IconSize, Document.settings.IconSize);
 				// Tree and tabs stay disabled until a connection succeeds; only the auto-connect
 				// path enables them.
 				tabControl1.Enabled = false;
@@ -342,7 +342,7 @@ namespace Tits
 						if ((fi.Attributes & FileAttributes.Directory) != 0)
 						{
 							caption = fi.Name;
-							rec.type = 1; // ディレクトリ
+							rec.type = (int)TitleClass.titleType.DIRECTORY; // ディレクトリ
 						}
 						else
 						{
@@ -539,7 +539,7 @@ namespace Tits
 
 		private void mnuTool1_DropDownOpening(object sender, EventArgs e)
 		{
-			mnuSection1.Enabled = Document.titles == null ? false : true;
+			mnuSection1.Enabled = Document.titles != null;
 			mnuSection2.Enabled = mnuSection1.Enabled;
 			mnuToolUpdate.Enabled = mnuSection1.Enabled;
 			mnuToolRegister.Enabled = mnuSection1.Enabled;

@@ -8,6 +8,7 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 using System.Data.OleDb;
+using Tits.Function;
 
 namespace Tits
 {
@@ -56,20 +57,20 @@ namespace Tits
 			try
 			{
 				// Delete returns 0 on success; any other value is reported as a failure.
-				if( Document.titles.Delete(CurrentRecord.n) == 0 ) 
+				if( Document.titles.Delete(CurrentRecord.n) == ErrorCode.SUCCESS ) 
 				{
 					this.statusLabel2.Text = "削除に成功しました。";
 					// The remaining rows of the deleted item's category and group are queried
 					// before the views are rebuilt. This lets the tree reselect that node only if
 					// it still exists after the delete.
-					DataTable dr =
+					DataTable remaining =
 						Document.titles.Query("category='" + 
 						(curCategory ?? "").Replace("'", "''") + "' AND " +
 						"author='" + (curAuthor ?? "").Replace("'", "''") + "'");
 					
 					ShowListView();
 					ShowTreeView();
-					if( dr.Rows.Count > 0 )
+					if( remaining.Rows.Count > 0 )
 					{
 						SelectTreeNode(curCategory, curAuthor);
 					}
@@ -320,7 +321,7 @@ namespace Tits
 						process1.StartInfo.FileName = Gv;
 						process1.StartInfo.Arguments = path;
 					}
-					else if( CurrentRecord != null && CurrentRecord.type == 2 )
+					else if( CurrentRecord != null && CurrentRecord.type == (int)TitleClass.titleType.FLOPPY_DISK )
 					{  // ボリューム
 						if( MessageBox.Show("ボリュームを開こうとしました。パス名が有効なパスで実際にメディアが適切なドライブに挿入されている"
 							+ "必要があります。\r\nこのボリュームを開きますか?", "確認", 
@@ -465,7 +466,7 @@ namespace Tits
                     // Execute returns 0 on success. The view is refreshed afterwards whether the
                     // command succeeded or reported an error.
                     int returnValue = Document.titles.Execute(dlg.SQL);
-                    if (returnValue == 0)
+                    if (returnValue == ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("コマンドの実行が終了しました。", "結果");
                     }
@@ -654,7 +655,7 @@ namespace Tits
 		private void mnuGetDirInfo_Click(object sender, System.EventArgs e)
 		{
 			// Type 1 is a directory and type 2 is a volume; only these have a folder to list.
-			if( CurrentRecord.type == 1 || CurrentRecord.type == 2 )
+			if( CurrentRecord.type == (int)TitleClass.titleType.DIRECTORY || CurrentRecord.type == (int)TitleClass.titleType.FLOPPY_DISK )
 			{
 				try
 				{
@@ -680,7 +681,7 @@ namespace Tits
 						{
 							sb.Append(file + "\r\n");
 						}
-						if( Document.titles.UpdateInfo(CurrentRecord.n, sb.ToString()) == 0 )
+						if( Document.titles.UpdateInfo(CurrentRecord.n, sb.ToString()) == ErrorCode.SUCCESS )
 						{
 							MessageBox.Show("レコード番号'" + CurrentRecord.n.ToString() + "'の情報フィールドが更新されました。\r\n"
 								+ "(注意) 表示は自動的に更新されません。", 
@@ -739,16 +740,16 @@ namespace Tits
                     TitsHttp.StartInfo.FileName = Path.Combine(Application.StartupPath, Properties.Resources.TitsHttp);
                     TitsHttp.Start();
                     this.mnuWebStartPause.Text = "リスナ停止";
-                    this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerPause);
-                    this.btnWeb.Image = (Image)(Properties.Resources.ListenerPause);
+                    this.mnuWebStartPause.Image = Properties.Resources.ListenerPause;
+                    this.btnWeb.Image = Properties.Resources.ListenerPause;
                     this.btnWeb.Text = "リスナ停止";
                 }
                 else
                 {
                     TitsHttp.Kill();
                     this.mnuWebStartPause.Text = "リスナスタート";
-                    this.btnWeb.Image = (Image)(Properties.Resources.ListenerStart);
-                    this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerStart);
+                    this.btnWeb.Image = Properties.Resources.ListenerStart;
+                    this.mnuWebStartPause.Image = Properties.Resources.ListenerStart;
                     this.btnWeb.Text = "リスナスタート";
                 }
             }
@@ -756,8 +757,8 @@ namespace Tits
             {
                 MessageBox.Show("すでにリスナは停止しています。" + ex.Message, "エラー");
                 this.mnuWebStartPause.Text = "リスナスタート";
-                this.btnWeb.Image = (Image)(Properties.Resources.ListenerStart);
-                this.mnuWebStartPause.Image = (Image)(Properties.Resources.ListenerStart);
+                this.btnWeb.Image = Properties.Resources.ListenerStart;
+                this.mnuWebStartPause.Image = Properties.Resources.ListenerStart;
                 this.btnWeb.Text = "リスナスタート";
             }
         }
@@ -824,7 +825,7 @@ namespace Tits
                     // parent, so it is only valid for group nodes.
                     int returnValue = Document.titles.MoveNodes(StoredCategory(treeView1.SelectedNode.Parent), treeView1.SelectedNode.Text, dlg.NodeName);
 
-                    if (returnValue != 0)
+                    if (returnValue != ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("項目の移動に失敗しました。", "エラー");
                     }
@@ -935,7 +936,7 @@ namespace Tits
                     }
                     // A null group deletes the whole category; a non-null group deletes only that
                     // group.
-                    if (Document.titles.Delete(category, author) != 0)
+                    if (Document.titles.Delete(category, author) != ErrorCode.SUCCESS)
                     {
                         MessageBox.Show("ノードの削除に失敗しました。", "結果");
                     }
@@ -957,8 +958,8 @@ namespace Tits
                     }
                     else
                     {
-                        string[] auhtors = Document.titles.GetAuthors(category);
-                        if (auhtors.Length > 0)
+                        string[] authors = Document.titles.GetAuthors(category);
+                        if (authors.Length > 0)
                         {
                             // If the category still has groups, the selection moves to the parent
                             // category, and its first child is then selected. Otherwise the first
@@ -1075,7 +1076,7 @@ namespace Tits
                         this.process1.StartInfo.Arguments = path;
                         this.process1.Start();
                     }
-                    else if (type == 2)
+                    else if (type == (int)TitleClass.titleType.FLOPPY_DISK)
                     {  // ボリューム
                         if (MessageBox.Show("ボリュームを開こうとしました。パス名が有効なパスで実際にメディアが適切なドライブに挿入されている"
                             + "必要があります。\r\nこのボリュームを開きますか?", "確認",

@@ -5,6 +5,7 @@ using System.Drawing;
 using System.Text;
 using System.IO;
 using System.Windows.Forms;
+using Tits.Function;
 
 namespace Tits
 {
@@ -65,7 +66,7 @@ namespace Tits
                 }
                 // Any nonzero result from the update calls is treated as failure, and the label
                 // edit is cancelled, so the tree keeps the name that the database has.
-                if (result != 0)
+                if (result != ErrorCode.SUCCESS)
                 {
                     e.CancelEdit = true;
                     System.Windows.Forms.MessageBox.Show("変更中にエラーが見つかりました。", "エラー");
@@ -156,18 +157,15 @@ namespace Tits
                 if (listView1.SelectedItems.Count > 0 && treeView1.SelectedNode.Level > 0)
                 {
                     StringBuilder sb = new StringBuilder();
-                    string s;
                     foreach (ListViewItem lv in listView1.SelectedItems)
                     {
-                        s = lv.SubItems[2].Text;
-                        sb.Append(s);
+                        sb.Append(lv.SubItems[2].Text);
                         sb.Append('\t');
                     }
                     // Removes the trailing tab, so "a\tb\t" becomes "a\tb". The selection count
                     // was checked above, so at least one tab is always there to remove.
                     sb.Remove(sb.Length - 1, 1);
-                    s = sb.ToString();
-                    DoDragDrop(s, DragDropEffects.Copy);
+                    DoDragDrop(sb.ToString(), DragDropEffects.Copy);
                 }
             }
         }
@@ -283,7 +281,7 @@ namespace Tits
         {
             // This returns true only if at least one category has a non-empty name; a database
             // that holds nothing but uncategorised entries still counts as empty.
-            bool pandaFound = false;
+            bool namedCategoryFound = false;
             this.btnRefresh.Enabled = true;
             this.treeView1.Nodes.Clear();
             try
@@ -303,7 +301,7 @@ namespace Tits
                     else
                     {
                         tn = this.treeView1.Nodes.Add(category);
-                        pandaFound = true;
+                        namedCategoryFound = true;
                     }
                     tn.ImageIndex = 0;
                     authors = Document.titles.GetAuthors(category);
@@ -335,7 +333,7 @@ namespace Tits
             catch (Exception)
             {
             }
-            return pandaFound;
+            return namedCategoryFound;
         }
         private void ShowListView()
         {
@@ -365,15 +363,12 @@ namespace Tits
             {
                 this.imageList2.Images.Add(Tits.Properties.Resources.Authors);
             }
-            // index is counted up but never read.
-            int index = 1;
             ListViewItem lv;
-            foreach (TreeNode cat in this.treeView1.SelectedNode.Nodes)
+            foreach (TreeNode authorNode in this.treeView1.SelectedNode.Nodes)
             {
                 lv = new ListViewItem();
                 lv.Text = "";
-                lv.SubItems.Add(cat.Text);
-                index++;
+                lv.SubItems.Add(authorNode.Text);
                 // An ImageKey is used here even though the image was added without a key.
                 lv.ImageKey = "Authors";
                 listView1.Items.Add(lv);
@@ -430,13 +425,13 @@ namespace Tits
                     {
                         switch (newType)
                         {
-                            case 1:
+                            case (int)TitleClass.titleType.DIRECTORY:
                                 lv.ImageKey = "FOLDER";
                                 break;
-                            case 2:
+                            case (int)TitleClass.titleType.FLOPPY_DISK:
                                 lv.ImageKey = "FD";
                                 break;
-                            case 3:
+                            case (int)TitleClass.titleType.URL:
                                 lv.ImageKey = "URL";
                                 break;
                             default:
@@ -471,9 +466,6 @@ namespace Tits
                                     }
                                 }
                                 catch (Exception)
-                                {
-                                }
-                                finally
                                 {
                                 }
                                 break;
@@ -1057,7 +1049,7 @@ namespace Tits
             {
                 try
                 {
-                    if (Document.titles.Insert(dlg.Record) == 0)
+                    if (Document.titles.Insert(dlg.Record) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが追加されました。";
                         // The list is refreshed before the tree is rebuilt and then reselected;
@@ -1087,7 +1079,7 @@ namespace Tits
             {
                 try
                 {
-                    if (Document.titles.Insert(dlg.Record) == 0)
+                    if (Document.titles.Insert(dlg.Record) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが追加されました。";
                         ShowListView();
@@ -1121,7 +1113,7 @@ namespace Tits
             dlg.Record = CurrentRecord;
             if (dlg.ShowDialog() == DialogResult.OK)
             {
-                if (Document.titles.Update(dlg.Record) == 0)
+                if (Document.titles.Update(dlg.Record) == ErrorCode.SUCCESS)
                 {
                     statusLabel2.Text = "更新に成功しました。";
                     // The edited record is written back to the row's slot before the list is
@@ -1148,9 +1140,8 @@ namespace Tits
             {
                 try
                 {
-                    TitleClass.TitleRecord rec = new TitleClass.TitleRecord();
                     // A copy of the current record, so that the edits below leave the cached record as it is.
-                    rec = new TitleClass.TitleRecord { caption = CurrentRecord.caption, path = CurrentRecord.path, image = CurrentRecord.image, info = CurrentRecord.info, type = CurrentRecord.type, tag = CurrentRecord.tag };
+                    TitleClass.TitleRecord rec = new TitleClass.TitleRecord { caption = CurrentRecord.caption, path = CurrentRecord.path, image = CurrentRecord.image, info = CurrentRecord.info, type = CurrentRecord.type, tag = CurrentRecord.tag };
                     rec.category = dlg.Category;
                     rec.author = dlg.Author;
                     if (dlg.Author == "")
@@ -1160,7 +1151,7 @@ namespace Tits
                     }
                     // Setting n to 0 marks the record as new, so Insert assigns a new key.
                     rec.n = 0;
-                    if (Document.titles.Insert(rec) == 0)
+                    if (Document.titles.Insert(rec) == ErrorCode.SUCCESS)
                     {
                         statusLabel2.Text = "新しいデータが複製されました。";
                         ShowListView();

@@ -1,3 +1,5 @@
+using Tits.Function;
+
 namespace Tits
 {
     public partial class TitleClass
@@ -199,7 +201,7 @@ namespace Tits
         /// <returns>成功：0</returns>
         public int Insert(TitleRecord rec)
         {
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -210,9 +212,9 @@ namespace Tits
                 string pa = rec.path.Replace("'", "''");
                 string im = rec.image.Replace("'", "''");
                 string au = rec.author.Replace("'", "''");
-                string ca2 = rec.category.Replace("'", "''");
+                string cat = rec.category.Replace("'", "''");
 
-                if ((au == "") || (ca2 == "") || (pa == ""))
+                if ((au == "") || (cat == "") || (pa == ""))
                 {
                     return -1;
                 }
@@ -224,7 +226,7 @@ namespace Tits
                     rec.n = this.GetNumber();
                 }
 
-                object[] param = { rec.n, ca, pa, im, au, ca2, inf, rec.type, rec.tag, tstamp };
+                object[] param = { rec.n, ca, pa, im, au, cat, inf, rec.type, rec.tag, tstamp };
 
                 command1.CommandText = string.Format(TitleClass.InsertCommand, param);
                 
@@ -299,7 +301,7 @@ namespace Tits
         public int Update(TitleRecord rec)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -308,16 +310,16 @@ namespace Tits
                 string pa = rec.path.Replace("'", "''");
                 string im = rec.image.Replace("'", "''");
                 string au = rec.author.Replace("'", "''");
-                string ca2 = rec.category.Replace("'", "''");
+                string cat = rec.category.Replace("'", "''");
 
-                if ((au == "") || (ca2 == "") || (pa == ""))
+                if ((au == "") || (cat == "") || (pa == ""))
                 {
                     return -1;
                 }
 
                 string inf = rec.info.Replace("'", "''");
 
-                object[] param = { rec.n, ca, pa, im, au, ca2, inf, rec.type, rec.tag };
+                object[] param = { rec.n, ca, pa, im, au, cat, inf, rec.type, rec.tag };
 
                 command1.CommandText = string.Format(TitleClass.UpdateCommand, param);
                 
@@ -350,7 +352,7 @@ namespace Tits
                 return -1;
             }
             
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -386,7 +388,7 @@ namespace Tits
                 return -1;
             }
             
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -418,7 +420,7 @@ namespace Tits
         public int UpdateInfo(int n, string v, bool append)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -474,7 +476,7 @@ namespace Tits
         public int MoveNodes(string cat_Before, string author, string cat_After)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -505,15 +507,15 @@ namespace Tits
         public int Delete(int n)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
                 command1.CommandText = "DELETE FROM [titles] WHERE n = " + n.ToString();
 
-                int o = command1.ExecuteNonQuery();
+                int nRow = command1.ExecuteNonQuery();
                 
-                if (o == 0)
+                if (nRow == 0)
                 {
                     ret = -1;
                 }
@@ -537,7 +539,7 @@ namespace Tits
         public int Delete(string category, string author)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -576,7 +578,7 @@ namespace Tits
         /// <returns>成功：0、失敗：-1</returns>
         public int DeleteTimeStamp(int tstamp)
         {
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -826,8 +828,7 @@ namespace Tits
                 {
                     int n = rd.GetInt32(0);
                     string s = rd.GetString(1);
-                    string x = s + "," + n.ToString();
-                    ls.Add(x);
+                    ls.Add(s + "," + n.ToString());
                 }
 
                 rd.Close();
@@ -874,7 +875,7 @@ namespace Tits
         public int Execute(string cmdText)
         {
             // 戻り値
-            int ret = 0;
+            int ret = ErrorCode.SUCCESS;
 
             try
             {
@@ -966,25 +967,25 @@ namespace Tits
 
                 foreach (System.Data.DataRow drow in ds.Tables[0].Rows)
                 {
-                    string x = "[path]";
-                    string z = drow[1].ToString();
+                    string column = "[path]";
+                    string path = drow[1].ToString();
 
                     if (data.Thumbnail)
                     {
                         if (drow[2] is System.DBNull)
                         {
-                            z = "";
+                            path = "";
                         }
                         else
                         {
-                            z = drow[2].ToString();
+                            path = drow[2].ToString();
                         }
 
-                        x = "[image]";
+                        column = "[image]";
                     }
 
-                    z = z.Replace(data.OldPath, data.NewPath);
-                    System.Data.OleDb.OleDbCommand cmd = this.CreateCommand("UPDATE [titles] SET " + x + "=? WHERE n=" + drow[0], z);
+                    path = path.Replace(data.OldPath, data.NewPath);
+                    System.Data.OleDb.OleDbCommand cmd = this.CreateCommand("UPDATE [titles] SET " + column + "=? WHERE n=" + drow[0], path);
                     cmd.ExecuteNonQuery();
                 }
 	        }

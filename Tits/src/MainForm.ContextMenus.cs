@@ -6,6 +6,7 @@ namespace Tits
 	using System.Security.Permissions;
 	using System.Text;
 	using System.Windows.Forms;
+	using Tits.Function;
 
 	public partial class MainForm : System.Windows.Forms.Form
 	{
@@ -102,20 +103,18 @@ namespace Tits
 		/// </summary>
 		private void mnuInformation_Click(object sender, EventArgs e)
 		{
-			string path;
-			path = CurrentRecord.info;
+			string path = CurrentRecord.info;
 
 			try
 			{
-				FormInfomation dialog = infoWindow;
 				// The handler is reassigned on every open, so a save from the info window updates
 				// the record it was opened for, whatever is selected by then.
 				int n = CurrentRecord.n;
-				dialog.OnUpdateInfo = delegate(string newinfo)
+				infoWindow.OnUpdateInfo = delegate(string newinfo)
 				{
 					// A return value of zero counts as success; any other value is reported as a
 					// failure.
-					if (Document.titles.UpdateInfo(n, newinfo) == 0)
+					if (Document.titles.UpdateInfo(n, newinfo) == ErrorCode.SUCCESS)
 					{
 						MessageBox.Show("レコード'" + n.ToString() + "'の情報を更新しました。(注意)表示は自動的に更新されません。",
 							"結果");
@@ -493,11 +492,11 @@ namespace Tits
 			int idx = dataGridView1.SelectedCells[0].RowIndex;
 			// The new-row placeholder holds no item to find.
 			if (dataGridView1.Rows[idx].IsNewRow) return;
-			// Column 5 holds the category id and column 4 the author, and both are used to find
+			// Column 5 holds the category and column 4 the author, and both are used to find
 			// the tree node before switching to the list tab.
-			string catid = dataGridView1.Rows[idx].Cells[5].Value.ToString();
+			string category = dataGridView1.Rows[idx].Cells[5].Value.ToString();
 			string author = dataGridView1.Rows[idx].Cells[4].Value.ToString();
-			this.SelectTreeNode(catid, author);
+			this.SelectTreeNode(category, author);
 			tabControl1.SelectedIndex = 0;
 		}
 
